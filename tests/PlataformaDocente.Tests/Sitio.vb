@@ -1,0 +1,66 @@
+Imports System.Collections.Generic
+Imports System.Net
+Imports System.Net.Http
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports Newtonsoft.Json.Linq
+
+' The tests share one running site and one database: they run one after another.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Drives the running site as a browser does: keeps its cookies, posts a page's form back with
+''' its hidden fields, and calls page methods.
+''' </summary>
+Public Class Sitio
+
+    Public Shared ReadOnly Base As String = If(Environment.GetEnvironmentVariable("PD_URL"), "http://127.0.0.1:8080/")
+
+    Public ReadOnly Cliente As HttpClient
+    Public UltimaUrl As Uri
+
+    Public Sub New()
+        Dim manejador As New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = True}
+        Cliente = New HttpClient(manejador) With {.BaseAddress = New Uri(Base), .Timeout = TimeSpan.FromSeconds(120)}
+    End Sub
+
+    Private Function Leer(respuesta As HttpResponseMessage) As String
+        UltimaUrl = respuesta.RequestMessage.RequestUri
+        Return respuesta.Content.ReadAsStringAsync().Result
+    End Function
+
+    Public Function Obtener(ruta As String) As String
+        Return Leer(Cliente.GetAsync(ruta).Result)
+    End Function
+
+    ''' <summary>Posts the page's hidden inputs back with the given fields, as its form would.</summary>
+    Public Function EnviarFormulario(ruta As String, html As String, campos As IDictionary(Of String, String)) As String
+        Dim valores As New Dictionary(Of String, String)
+        For Each m As Match In Regex.Matches(html, "<input[^>]*type=""hidden""[^>]*>", RegexOptions.IgnoreCase)
+            Dim nombre = Regex.Match(m.Value, "name=""([^""]*)""").Groups(1).Value
+            If nombre <> "" Then valores(nombre) = WebUtility.HtmlDecode(Regex.Match(m.Value, "value=""([^""]*)""").Groups(1).Value)
+        Next
+        For Each par In campos
+            valores(par.Key) = par.Value
+        Next
+        Return Leer(Cliente.PostAsync(ruta, New FormUrlEncodedContent(valores)).Result)
+    End Function
+
+    ''' <summary>Signs in on inicio.aspx with the RUT as typed and the password; returns the page it lands on.</summary>
+    Public Function Ingresar(rut As String, clave As String, Optional ruta As String = "inicio.aspx") As String
+        Dim pagina = Obtener(ruta)
+        Return EnviarFormulario(ruta, pagina, New Dictionary(Of String, String) From {
+            {"loginUser", rut}, {"loginPassword", clave}, {"__EVENTTARGET", "btnLogin"}, {"__EVENTARGUMENT", ""}})
+    End Function
+
+    ''' <summary>Calls a page method and returns what it wrote: its "d" member when it has one.</summary>
+    Public Function Metodo(ruta As String, nombre As String, Optional datos As Object = Nothing) As JToken
+        Dim cuerpo As New StringContent(If(datos Is Nothing, "{}", JObject.FromObject(datos).ToString()), Encoding.UTF8, "application/json")
+        Dim texto = Leer(Cliente.PostAsync(ruta & "/" & nombre, cuerpo).Result)
+        Dim d = JObject.Parse(texto)("d")
+        If d.Type <> JTokenType.String OrElse CStr(d) = "" Then Return d
+        Dim interior = JToken.Parse(CStr(d))
+        Return If(interior.Type = JTokenType.Object AndAlso interior("d") IsNot Nothing, interior("d"), interior)
+    End Function
+
+End Class

@@ -49,8 +49,10 @@ Public Class Sitio
     ''' <summary>Signs in on inicio.aspx with the RUT as typed and the password; returns the page it lands on.</summary>
     Public Function Ingresar(rut As String, clave As String, Optional ruta As String = "inicio.aspx") As String
         Dim pagina = Obtener(ruta)
-        Return EnviarFormulario(ruta, pagina, New Dictionary(Of String, String) From {
+        pagina = EnviarFormulario(ruta, pagina, New Dictionary(Of String, String) From {
             {"loginUser", rut}, {"loginPassword", clave}, {"__EVENTTARGET", "btnLogin"}, {"__EVENTARGUMENT", ""}})
+        ' index.html sends the browser on to Home with a meta refresh.
+        Return If(UltimaUrl.AbsolutePath.EndsWith("/index.html"), Obtener("portada/home.aspx"), pagina)
     End Function
 
     ''' <summary>Calls a page method and returns what it wrote: its "d" member when it has one.</summary>
@@ -61,6 +63,22 @@ Public Class Sitio
         If d.Type <> JTokenType.String OrElse CStr(d) = "" Then Return d
         Dim interior = JToken.Parse(CStr(d))
         Return If(interior.Type = JTokenType.Object AndAlso interior("d") IsNot Nothing, interior("d"), interior)
+    End Function
+
+    Public Shared ReadOnly BaseDatos As String = If(Environment.GetEnvironmentVariable("PD_DB"),
+        "Data Source=127.0.0.1,14330;Initial Catalog=PlataformaDocente;User ID=plataforma;Password=Docente.2019;Encrypt=False")
+
+    ''' <summary>Runs one statement on the site's database with @p0, @p1... as parameters; returns its rows.</summary>
+    Public Shared Function Consulta(sql As String, ParamArray valores() As Object) As Data.DataTable
+        Dim tabla As New Data.DataTable()
+        Using conexion As New Data.SqlClient.SqlConnection(BaseDatos), comando As New Data.SqlClient.SqlCommand(sql, conexion)
+            For i = 0 To valores.Length - 1
+                comando.Parameters.AddWithValue("@p" & i, valores(i))
+            Next
+            conexion.Open()
+            tabla.Load(comando.ExecuteReader())
+        End Using
+        Return tabla
     End Function
 
 End Class

@@ -71,7 +71,7 @@ Partial Class Login
             If Len(Trim(myRut.ToString)) > 0 And Len(Trim(loginPassword.Value)) Then
                 If myBoSession.Connect() Then
                     Dim timeout As New TimeSpan(0, 0, HttpContext.Current.Session.Timeout, 0, 0)
-                    HttpContext.Current.Cache.Insert(myUser, myUser, Nothing, Cache.NoAbsoluteExpiration, timeout, Caching.CacheItemPriority.NotRemovable, Nothing)
+                    HttpContext.Current.Cache.Add(myUser, myUser, Nothing, Cache.NoAbsoluteExpiration, timeout, Caching.CacheItemPriority.NotRemovable, Nothing)
 
                     Session("user") = myUser
 

@@ -13,7 +13,7 @@ URL=http://127.0.0.1:8080/
 
 instalar() {
     local faltan=()
-    for p in mono-devel mono-fastcgi-server4 nginx-light postgresql libreoffice-writer-nogui; do
+    for p in mono-devel mono-fastcgi-server4 nginx-light postgresql libreoffice-writer-nogui poppler-utils; do
         dpkg -s "$p" >/dev/null 2>&1 || faltan+=("$p")
     done
     if [ ${#faltan[@]} -gt 0 ]; then

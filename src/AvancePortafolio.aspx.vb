@@ -1004,7 +1004,7 @@ Public Class AvancePortafolio
         Try
             'TAREAS
             contenido = CType(HttpContext.Current.Session("AvancePF"), String)
-            rutaServidor = Configuration.ConfigurationManager.AppSettings("pathDescargar")
+            rutaServidor = System.Configuration.ConfigurationManager.AppSettings("pathDescargar")
             NombreServidor = "AvancePF_" & HttpContext.Current.Session.SessionID & ".html"
             STW = New StreamWriter(rutaServidor + NombreServidor)
             With STW

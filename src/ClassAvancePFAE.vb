@@ -91,7 +91,7 @@ Public Class ClassAvancePFAE
                     stNomInformeAvance = Now.ToString("HHmmss") & "_" & AnoPeriodo & "_" & Rut_Docente & "_AvancePF"
 
 
-                    stNombre_archivo = stPathDescarga & "Temp\" & stNomInformeAvance & ".docx"
+                    stNombre_archivo = stPathDescarga & "Temp/" & stNomInformeAvance & ".docx"
                     Dim stPathNomPlanSnIncP7 As String
                     ' COD_NIVEL "EMTP" selects the TP template here and Tags_BodyPFTP below. Every
                     ' other level uses the standard template and Tags_BodyPF. Both choices must
@@ -172,7 +172,7 @@ Public Class ClassAvancePFAE
 
                         ' Clones are appended in the order of the filled copy, so the saved body
                         ' keeps the template's sequence.
-                        For Each element As Object In childeElement
+                        For Each element As OpenXmlElement In childeElement
                             Dim el = element.CloneNode(True)
                             NuevoBody.Append(el)
                         Next
@@ -288,7 +288,7 @@ Public Class ClassAvancePFAE
                     nom_archivoPdfsinext = AnoPeriodo & "_" & Rut_Docente & "_AvanceAE"
                     stNomInformeAvance = Now.ToString("HHmmss") & "_" & AnoPeriodo & "_" & Rut_Docente & "_AvanceAE"
 
-                    stNombre_archivo = stPathDescarga & "Temp\" & stNomInformeAvance & ".docx"
+                    stNombre_archivo = stPathDescarga & "Temp/" & stNomInformeAvance & ".docx"
 
                     DatosDocente(dr_Avance)
 
@@ -333,7 +333,7 @@ Public Class ClassAvancePFAE
                         'Barremos el nuevo body agregando al original los elementos del documento
                         Dim childeElement = newBody.ChildElements
 
-                        For Each element As Object In childeElement
+                        For Each element As OpenXmlElement In childeElement
                             Dim el = element.CloneNode(True)
                             NuevoBody.Append(el)
                         Next
@@ -421,7 +421,7 @@ Public Class ClassAvancePFAE
         ' before any tag routine reaches this method. Parse returns the elements in order, and
         ' they are appended after whatever is left in the block.
         Dim newElements As IList(Of OpenXmlCompositeElement) = converter.Parse(contenido)
-        tblPFTP.Append(newElements)
+        tblPFTP.SdtContentBlock.Append(newElements)
 
     End Sub
 

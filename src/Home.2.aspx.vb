@@ -342,7 +342,7 @@ Public Class HomeP
                     oBoset.SetDateTime("FECHA_ACTUALIZACION", oBoset.GetDBDate)
                     oBoset.SetString("ID_USR_ACTUALIZACION", oBoset.BOSession.UserID)
 
-                    If Not oBoset.Save(Solex.Base.DataAccess.BOSET.SAVE.ALL, True) Then
+                    If Not oBoset.Save(1, True) Then
                         Return "{""d"":{""__error"":" & Utilities.Serialize(oBoset.ErrorMessage, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & "}}"
                     End If
 

@@ -980,7 +980,7 @@ Public Class Home
         nombrePDF = periodo & "_" & HttpContext.Current.Session("Rut_Docente") & "_" & "InformeComparativo"
         nombreservidor = DateAndTime.Now.ToString("HHmmss") & "_" & periodo & "_" & HttpContext.Current.Session("Rut_Docente") & "_" & "InformeComparativo"
         'nombre temporal para generar archivos
-        nombreTemp = ruta & "temp\" & nombrePDF & ".docx"
+        nombreTemp = ruta & "temp/" & nombrePDF & ".docx"
 
         Try
             'tomar conexion
@@ -1051,7 +1051,7 @@ Public Class Home
                 Tablamodelo.AppendChild(rowClone)
             Next
 
-            For Each tabla As Object In CloneBody.ChildElements
+            For Each tabla In CloneBody.ChildElements
                 Dim cloneTabla = tabla.CloneNode(True)
                 cuerpo.Append(cloneTabla)
             Next

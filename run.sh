@@ -105,6 +105,7 @@ CONF
 instalar
 compilar
 trap detener EXIT
+trap 'exit 130' INT TERM
 detener
 iniciar
 

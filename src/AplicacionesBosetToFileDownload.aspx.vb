@@ -21,7 +21,7 @@ Partial Public Class AplicacionesBosetToFileDownload
             If Tipo = "0" Then
                 Ano = Request.Form("Ano").ToString
                 raizArchivo = System.Configuration.ConfigurationManager.AppSettings("PathDocumento")
-                rutaArchivo = raizArchivo + Ano + "\" + Request.Form("Evaluacion").ToString + "\"
+                rutaArchivo = raizArchivo + Ano + "/" + Request.Form("Evaluacion").ToString + "/"
             ElseIf Tipo = "1" Then
 
                 rutaArchivo = System.Configuration.ConfigurationManager.AppSettings("PathAyudaDocente")

@@ -51,7 +51,7 @@ Partial Public Class Fichas
             If consultaEv.RowCount > 0 Then
                 Ano = System.Web.HttpContext.Current.Session("AnoPeriodo")
                 Evaluacion = CType(System.Web.HttpContext.Current.Session("IdEvaluacion"), Integer)
-                FilePath = System.Configuration.ConfigurationManager.AppSettings("PathDocumento") + Ano + "\" & Evaluacion & "\"
+                FilePath = System.Configuration.ConfigurationManager.AppSettings("PathDocumento") + Ano + "/" & Evaluacion & "/"
                 FileName = consultaEv.GetString("NOMBRE_DOCUMENTO_REAL")
                 Dim nombreServidor = consultaEv.GetString("NOMBRE_DOCUMENTO_SERVIDOR")
 
@@ -109,7 +109,7 @@ Partial Public Class Fichas
                     consultaEv.BeginTransaction()
                     Ano = System.Web.HttpContext.Current.Session("AnoPeriodo")
                     Evaluacion = CType(System.Web.HttpContext.Current.Session("IdEvaluacion"), Integer)
-                    Path = System.Configuration.ConfigurationManager.AppSettings("PathDocumento") + Ano & "\" & Evaluacion & "\" & consultaEv.GetString("NOMBRE_DOCUMENTO_SERVIDOR")
+                    Path = System.Configuration.ConfigurationManager.AppSettings("PathDocumento") + Ano & "/" & Evaluacion & "/" & consultaEv.GetString("NOMBRE_DOCUMENTO_SERVIDOR")
                     Dim dVersion As DataRow = boDocumento.NewRow()
                     boDocumento.SetNewRow(dVersion, "ID_DOCUMENTO", consultaEv.GetInteger("ID_DOCUMENTO"))
                     boDocumento.SetNewRow(dVersion, "NOMBRE_TABLA", consultaEv.GetString("NOMBRE_TABLA"))

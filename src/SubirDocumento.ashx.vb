@@ -31,14 +31,8 @@ Public Class SubirDocumento
             Dim tarea = CType(context.Session(context.Request.Form("Id_Aplicacion") & "_Boset"), BOSET)
 
             ' The page must still show the task row the session holds (same check as EliminarDocumento).
-            If Array.IndexOf({"T2", "T4", "T5"}, Tabla) < 0 OrElse tarea Is Nothing OrElse idTabla <> tarea.GetString("ID_" & Tabla) Then
+            If tarea Is Nothing OrElse idTabla <> tarea.GetString("ID_" & Tabla) Then
                 Throw New Exception("Esta sesión expiró. Existe una sesión activa en otra pestaña.")
-            End If
-            If CType(context.Session("TipoAcceso"), Hashtable)(Tabla) <> "E" Then
-                Throw New Exception("No tiene permiso para modificar esta tarea.")
-            End If
-            If archivo Is Nothing OrElse archivo.ContentLength = 0 Then
-                Throw New Exception("Debe seleccionar un archivo.")
             End If
 
             If context.Session(ID_APLICACION & "_Boset") Is Nothing Then

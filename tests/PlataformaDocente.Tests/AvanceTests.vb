@@ -1,7 +1,4 @@
 Imports System.Collections.Generic
-Imports System.Diagnostics
-Imports System.IO
-Imports System.Net.Http
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -14,12 +11,6 @@ Public Class AvanceTests
     Private Const AE As String = "portada/AvanceAutoevaluacion.aspx"
     Private Const PF As String = "portada/AvancePortafolio.aspx"
     Private Const FormAE As String = "Formularios/Fichas/Autoevaluacion.aspx"
-
-    Private Shared Function Entrar(rut As String) As Sitio
-        Dim sitio As New Sitio()
-        sitio.Ingresar(rut, "clave123")
-        Return sitio
-    End Function
 
     ''' <summary>The fields the self-assessment form posts (hidden inputs, text areas, checked radios).</summary>
     Private Shared Function CamposAE(html As String) As Dictionary(Of String, String)
@@ -60,18 +51,7 @@ Public Class AvanceTests
 
     Private Shared Function Descargar(sitio As Sitio, tipo As String, nombre As String) As Byte()
         Dim campos As New Dictionary(Of String, String) From {{"Tipo", tipo}, {"NombreServidor", nombre}, {"NombreCliente", nombre}}
-        Return sitio.Cliente.PostAsync("AplicacionesBosetToFileDownload.aspx", New FormUrlEncodedContent(campos)).Result.Content.ReadAsByteArrayAsync().Result
-    End Function
-
-    Private Shared Function TextoPdf(pdf As Byte()) As String
-        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf, 0, 4))
-        Dim archivo = Path.GetTempFileName()
-        File.WriteAllBytes(archivo, pdf)
-        Dim p = Process.Start(New ProcessStartInfo("pdftotext", archivo & " -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
-        Dim texto = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        File.Delete(archivo)
-        Return texto
+        Return sitio.Descargar(campos).Content.ReadAsByteArrayAsync().Result
     End Function
 
     Private Shared ReadOnly Respuestas As New Dictionary(Of String, String) From {
@@ -79,7 +59,7 @@ Public Class AvanceTests
 
     <Fact>
     Public Sub AvanceAE_MuestraLasRespuestasGuardadas()
-        Dim sitio = Entrar("12.345.678-5")
+        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         ConRespuestasAE(sitio, Sub()
                                    Dim pagina = sitio.Obtener(AE)
                                    Assert.Contains("Indicadores completos</td><td colspan='1'>Competente", pagina)
@@ -92,7 +72,7 @@ Public Class AvanceTests
 
     <Fact>
     Public Sub AvancePF_DocenteEMTP_VeLaVarianteTecnicoProfesional()
-        Dim sitio = Entrar("11.111.111-1")
+        Dim sitio As Sitio = Sitio.Entrar("11.111.111-1")
         sitio.Obtener("Formularios/Fichas/Tarea1.aspx")
         Dim pagina = sitio.Obtener(PF)
         Assert.Contains("Información general Planificación", pagina)
@@ -102,7 +82,7 @@ Public Class AvanceTests
 
     <Fact>
     Public Sub Avance_DocenteSinNadaGuardado_DiceQueNoHayInformacion()
-        Dim sitio = Entrar("13.131.313-6")
+        Dim sitio As Sitio = Sitio.Entrar("13.131.313-6")
         Assert.Contains("Aún no se ha ingresado información en su Autoevaluación.", sitio.Obtener(AE))
         Assert.Equal("", CStr(sitio.Metodo(AE, "Informe_AvanceAE")("__body")))
         Assert.Contains("Aún no se ha ingresado información al Portafolio.", sitio.Obtener(PF))
@@ -111,7 +91,7 @@ Public Class AvanceTests
 
     <Fact>
     Public Sub InformePF_TraeElInformeCompleto()
-        Dim sitio = Entrar("12.345.678-5")
+        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         sitio.Obtener(PF)
         Dim r = sitio.Metodo(PF, "Informe_AvancePF")
         Assert.Equal("", CStr(r("__error")))
@@ -121,7 +101,7 @@ Public Class AvanceTests
 
     <Fact>
     Public Sub GuardarHTML_SeDescargaConElInforme()
-        Dim sitio = Entrar("12.345.678-5")
+        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         sitio.Obtener(PF)
         sitio.Metodo(PF, "Informe_AvancePF")
         Dim r = sitio.Metodo(PF, "GuardarHTML")
@@ -133,13 +113,13 @@ Public Class AvanceTests
 
     <Fact>
     Public Sub DescargaPDFAE_TraeLasRespuestasDelDocente()
-        Dim sitio = Entrar("12.345.678-5")
+        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         ConRespuestasAE(sitio, Sub()
                                    Assert.Contains("display:normal", Regex.Match(sitio.Obtener(AE), "<input[^>]*id=""Mostrar_Avance_PDF_AE""[^>]*>").Value)
                                    Dim r = sitio.Metodo(AE, "descargaPDFAE")
                                    Assert.Equal("", CStr(r("__error")))
                                    Assert.Equal("2019_12345678_AvanceAE.pdf", CStr(r("__NombreServidor")))
-                                   Dim texto = TextoPdf(Descargar(sitio, "5", CStr(r("__NombreServidor"))))
+                                   Dim texto = Sitio.TextoPdf(Descargar(sitio, "5", CStr(r("__NombreServidor"))))
                                    Assert.Contains("12345678-5", texto)
                                    Assert.Contains("Pérez", texto)
                                    Assert.Contains("Competente", texto)
@@ -149,11 +129,11 @@ Public Class AvanceTests
 
     <Fact>
     Public Sub DescargaPDFPF_TraeLasRespuestasDelPortafolio()
-        Dim sitio = Entrar("12.345.678-5")
+        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         sitio.Obtener(PF)
         Dim r = sitio.Metodo(PF, "descargaPDFPF")
         Assert.Equal("", CStr(r("__error")))
-        Dim texto = TextoPdf(Descargar(sitio, "6", CStr(r("__NombreServidor"))))
+        Dim texto = Sitio.TextoPdf(Descargar(sitio, "6", CStr(r("__NombreServidor"))))
         Assert.Contains("12345678-5", texto)
         Assert.Contains("El curso tiene 32 estudiantes", texto)
         Assert.DoesNotContain("slx", texto, StringComparison.OrdinalIgnoreCase)

@@ -14,12 +14,6 @@ Public Class FormulariosTests
     Private Const Ruta As String = "Formularios/Fichas/"
     Private Const DocenteH As String = "77.777.777-7"
 
-    Private Shared Function Entrar(rut As String) As Sitio
-        Dim s As New Sitio()
-        s.Ingresar(rut, "clave123")
-        Return s
-    End Function
-
     ' Value of an input, or text of a textarea, with the given id in the page's HTML.
     Private Shared Function Campo(html As String, id As String) As String
         Dim area = Regex.Match(html, "<textarea[^>]*id=""" & id & """[^>]*>\r?\n?([^<]*)</textarea>")
@@ -40,7 +34,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub FichasMuestraDocenteYFichaElegida()
-        Dim s = Entrar(DocenteH)
+        Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Fichas.aspx?Ficha=T2")
         Assert.Contains("Héctor", WebUtility.HtmlDecode(html))
         Assert.Equal("T2", Campo(html, "tipo_ficha"))
@@ -52,7 +46,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub AutoevaluacionGuardaRespuestasYDialogo()
-        Dim s = Entrar(DocenteH)
+        Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Autoevaluacion.aspx")
         Dim r = Guardar(s, "Autoevaluacion.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
             {"rec_AE_P1_T", "1234D"}, {"rec_AE_P12_T", "4__1_"}, {"radio_si", "OpS"}, {"rec_AE_FUND_APORTE", "Mi aporte"},
@@ -72,7 +66,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub GuardarDesdePaginaViejaSeRechaza()
-        Dim s = Entrar(DocenteH)
+        Dim s = Sitio.Entrar(DocenteH)
         Dim viejo = Campo(s.Obtener(Ruta & "Tarea3.aspx"), "MyRowstamp")
         Dim r = Guardar(s, "Tarea3.aspx", viejo, New Dictionary(Of String, String) From {{"rec_T3_CARACT_ALUMNOS", "Primera"}})
         Assert.Equal("", CStr(r("__error")))
@@ -83,7 +77,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub Tarea2GuardaTipoDeEvaluacion()
-        Dim s = Entrar(DocenteH)
+        Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Tarea2.aspx")
         Dim r = Guardar(s, "Tarea2.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
             {"rec_ID_EVALUACION", Campo(html, "rec_ID_EVALUACION")}, {"op_T2_TIPO_EVALUACION", "OpcionB"}, {"rec_T2_INSTRUCCION", "Instrucción"}})
@@ -96,7 +90,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub Tarea5SinModulo3BorraLosTextos()
-        Dim s = Entrar(DocenteH)
+        Dim s = Sitio.Entrar(DocenteH)
         Dim r = Guardar(s, "T5_Gestion_de_la_Formacion_en_Aula.aspx", Campo(s.Obtener(Ruta & "T5_Gestion_de_la_Formacion_en_Aula.aspx"), "MyRowstamp"),
                         New Dictionary(Of String, String) From {{"op_T5_M3_OPCION", "Opcion1"}, {"rec_T5_TC_GENERAL", "General"}})
         Assert.Equal("", CStr(r("__error")))
@@ -113,7 +107,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub DocenteEMTPGuardaLosCamposTP()
-        Dim s = Entrar("11.111.111-1")
+        Dim s = Sitio.Entrar("11.111.111-1")
         Dim html = s.Obtener(Ruta & "Tarea1.aspx")
         Assert.Equal("EMTP", Campo(html, "Cod_Nivel"))
         Dim r = Guardar(s, "Tarea1.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
@@ -127,7 +121,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub PerfilDeConsultaNoGuardaLaAutoevaluacion()
-        Dim s = Entrar("8.888.888-K")
+        Dim s = Sitio.Entrar("8.888.888-K")
         s.Obtener("portada/Seleccionar.aspx")
         s.Metodo("portada/Seleccionar.aspx", "SeleccionarDocente", New With {.rut = DocenteH})
         Dim html = s.Obtener(Ruta & "Autoevaluacion.aspx")
@@ -154,7 +148,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub AdjuntoSeSubeDescargaReemplazaYElimina()
-        Dim s = Entrar(DocenteH)
+        Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Tarea4.aspx")
         Dim nombre = Guid.NewGuid().ToString("N")
         Dim r = Subir(s, html, "0", nombre & "-1.txt", "uno")
@@ -169,9 +163,9 @@ Public Class FormulariosTests
 
         Dim d = s.Metodo(Ruta & "Fichas.aspx", "DescargaDocumento", New With {.idDocumento = id})
         Assert.Equal("", CStr(d("__error")))
-        Dim archivo = s.Cliente.PostAsync("AplicacionesBosetToFileDownload.aspx", New FormUrlEncodedContent(New Dictionary(Of String, String) From {
+        Dim archivo = s.Descargar(New Dictionary(Of String, String) From {
             {"Tipo", "0"}, {"Ano", CStr(d("__ano"))}, {"Evaluacion", CStr(d("__eval"))}, {"NombreServidor", CStr(d("__servidor"))},
-            {"NombreCliente", CStr(d("__cliente"))}})).Result.Content.ReadAsStringAsync().Result
+            {"NombreCliente", CStr(d("__cliente"))}}).Content.ReadAsStringAsync().Result
         Assert.Equal("dos", archivo)
 
         Dim e = s.Metodo(Ruta & "Fichas.aspx", "EliminarDocumento", New With {.idDocumento = id, .idTabla = Campo(html, "rec_ID_TABLA"), .Tabla = "T4", .idApliccion = "294"})
@@ -182,7 +176,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub AdjuntoDeOtraTareaSeRechaza()
-        Dim s = Entrar(DocenteH)
+        Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Tarea4.aspx")
         Dim r = Subir(s, html, "0", "ajeno.txt", "x", Campo(html, "rec_ID_TABLA") & "9")
         Assert.Equal("Esta sesión expiró. Existe una sesión activa en otra pestaña.", CStr(r("__error")))
@@ -190,7 +184,7 @@ Public Class FormulariosTests
 
     <Fact>
     Public Sub ImagenDeDesempenoSoloSiExisteElArchivo()
-        Dim s = Entrar(DocenteH)
+        Dim s = Sitio.Entrar(DocenteH)
         Assert.Equal("../../Archivos/QME_T1EM_2019.png", Campo(s.Obtener(Ruta & "Tarea1.aspx"), "DesEsp"))
         Assert.Equal("", Campo(s.Obtener(Ruta & "Tarea3.aspx"), "DesEsp"))
     End Sub

@@ -17,7 +17,7 @@ Public Class HomeTests
 
     Private Shared Function Descargar(sitio As Sitio, tipo As String, servidor As String, cliente As String) As HttpResponseMessage
         Dim campos As New Dictionary(Of String, String) From {{"Tipo", tipo}, {"NombreServidor", servidor}, {"NombreCliente", cliente}}
-        Return sitio.Cliente.PostAsync("AplicacionesBosetToFileDownload.aspx", New FormUrlEncodedContent(campos)).Result
+        Return sitio.Descargar(campos)
     End Function
 
     <Fact>

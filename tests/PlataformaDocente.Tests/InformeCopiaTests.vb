@@ -1,6 +1,4 @@
 Imports System.Collections.Generic
-Imports System.Diagnostics
-Imports System.IO
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
 Imports Newtonsoft.Json.Linq
@@ -13,12 +11,6 @@ Imports Xunit
 Public Class InformeCopiaTests
 
     Private Const Home As String = "portada/home.aspx"
-
-    Private Shared Function Entrar(rut As String) As Sitio
-        Dim sitio As New Sitio()
-        sitio.Ingresar(rut, "clave123")
-        Return sitio
-    End Function
 
     ''' <summary>Calls showInformeCopia with the grid fields of Home's markup, as home.js does.</summary>
     Private Shared Function Grilla(sitio As Sitio) As JObject
@@ -34,13 +26,13 @@ Public Class InformeCopiaTests
 
     <Fact>
     Public Sub Boton_SoloParaEstado2009ConSuGrupoHabilitado()
-        Assert.Contains("id='btnInformeCopia'", CStr(Entrar("12.345.678-5").Metodo(Home, "BtsCopia")("__body")))
-        Assert.Equal("", CStr(Entrar("11.111.111-1").Metodo(Home, "BtsCopia")("__body")))
+        Assert.Contains("id='btnInformeCopia'", CStr(Sitio.Entrar("12.345.678-5").Metodo(Home, "BtsCopia")("__body")))
+        Assert.Equal("", CStr(Sitio.Entrar("11.111.111-1").Metodo(Home, "BtsCopia")("__body")))
     End Sub
 
     <Fact>
     Public Sub Grilla_MuestraLasFilasDeBoDeteccionSobre80PorCiento()
-        Dim r = Grilla(Entrar("12.345.678-5"))
+        Dim r = Grilla(Sitio.Entrar("12.345.678-5"))
         Assert.Equal("", CStr(r("d")("__error")))
         Dim filas = r("aaData").ToObject(Of String()())()
         Assert.Equal(3, filas.Length)
@@ -52,7 +44,7 @@ Public Class InformeCopiaTests
 
     <Fact>
     Public Sub Detalle_MuestraLasDosRespuestas()
-        Dim sitio = Entrar("12.345.678-5")
+        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         Grilla(sitio)
         Dim r = sitio.Metodo(Home, "InformeCopia", New With {.idEva = "12", .Tarea = "5", .NomTarea1 = "T5_TC_BALANCE", .NomTarea2 = "", .NomTarea3 = "", .Periodo = "2018"})
         Assert.Equal("", CStr(r("__error")))
@@ -64,7 +56,7 @@ Public Class InformeCopiaTests
 
     <Fact>
     Public Sub Detalle_RechazaNombresDeColumnaQueNoSonIdentificadores()
-        Dim sitio = Entrar("12.345.678-5")
+        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         Grilla(sitio)
         Dim r = sitio.Metodo(Home, "InformeCopia", New With {.idEva = "12", .Tarea = "5", .NomTarea1 = "T5_TC_BALANCE FROM PD_T5 --", .NomTarea2 = "", .NomTarea3 = "", .Periodo = "2018"})
         Assert.Equal("Parámetros no válidos.", CStr(r("__error")))
@@ -72,20 +64,13 @@ Public Class InformeCopiaTests
 
     <Fact>
     Public Sub Pdf_ListaLasFilasDelDocente()
-        Dim sitio = Entrar("12.345.678-5")
+        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         Grilla(sitio)
         Dim r = sitio.Metodo(Home, "descargaPDFCOPIA")
         Assert.Equal("", CStr(r("__error")))
         Assert.Equal("2019_12345678_InformeComparativo.pdf", CStr(r("__NombreServidor")))
         Dim campos As New Dictionary(Of String, String) From {{"Tipo", "7"}, {"NombreServidor", CStr(r("__NombreServidor"))}, {"NombreCliente", "informe.pdf"}}
-        Dim pdf = sitio.Cliente.PostAsync("AplicacionesBosetToFileDownload.aspx", New FormUrlEncodedContent(campos)).Result.Content.ReadAsByteArrayAsync().Result
-        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf, 0, 4))
-        Dim archivo = Path.GetTempFileName()
-        File.WriteAllBytes(archivo, pdf)
-        Dim p = Process.Start(New ProcessStartInfo("pdftotext", archivo & " -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
-        Dim texto = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        File.Delete(archivo)
+        Dim texto = Sitio.TextoPdf(sitio.Descargar(campos).Content.ReadAsByteArrayAsync().Result)
         Assert.Equal(3, Regex.Matches(texto, "Ximena Araya Campos").Count)
         Assert.DoesNotContain("slx_", texto)
     End Sub

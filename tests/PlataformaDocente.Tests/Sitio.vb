@@ -1,9 +1,12 @@
 Imports System.Collections.Generic
+Imports System.Diagnostics
+Imports System.IO
 Imports System.Net
 Imports System.Net.Http
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Newtonsoft.Json.Linq
+Imports Xunit
 
 ' The tests share one running site and one database: they run one after another.
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
@@ -55,6 +58,13 @@ Public Class Sitio
         Return If(UltimaUrl.AbsolutePath.EndsWith("/index.html"), Obtener("portada/home.aspx"), pagina)
     End Function
 
+    ''' <summary>A new browser signed in with the RUT and the seed's password.</summary>
+    Public Shared Function Entrar(rut As String) As Sitio
+        Dim sitio As New Sitio()
+        sitio.Ingresar(rut, "clave123")
+        Return sitio
+    End Function
+
     ''' <summary>Calls a page method and returns what it wrote: its "d" member when it has one.</summary>
     Public Function Metodo(ruta As String, nombre As String, Optional datos As Object = Nothing) As JToken
         Dim cuerpo As New StringContent(If(datos Is Nothing, "{}", JObject.FromObject(datos).ToString()), Encoding.UTF8, "application/json")
@@ -63,6 +73,11 @@ Public Class Sitio
         If d.Type <> JTokenType.String OrElse CStr(d) = "" Then Return d
         Dim interior = JToken.Parse(CStr(d))
         Return If(interior.Type = JTokenType.Object AndAlso interior("d") IsNot Nothing, interior("d"), interior)
+    End Function
+
+    ''' <summary>Posts the fields to the download page, as the pages' download form does; returns its answer.</summary>
+    Public Function Descargar(campos As IDictionary(Of String, String)) As HttpResponseMessage
+        Return Cliente.PostAsync("AplicacionesBosetToFileDownload.aspx", New FormUrlEncodedContent(campos)).Result
     End Function
 
     Public Shared ReadOnly BaseDatos As String = If(Environment.GetEnvironmentVariable("PD_DB"),
@@ -79,6 +94,18 @@ Public Class Sitio
             tabla.Load(comando.ExecuteReader())
         End Using
         Return tabla
+    End Function
+
+    ''' <summary>Checks the bytes are a PDF and returns its text as pdftotext reads it.</summary>
+    Public Shared Function TextoPdf(pdf As Byte()) As String
+        Assert.Equal("%PDF", Encoding.ASCII.GetString(pdf, 0, 4))
+        Dim archivo = Path.GetTempFileName()
+        File.WriteAllBytes(archivo, pdf)
+        Dim p = Process.Start(New ProcessStartInfo("pdftotext", archivo & " -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Encoding.UTF8})
+        Dim texto = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        File.Delete(archivo)
+        Return texto
     End Function
 
 End Class

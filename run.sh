@@ -9,6 +9,8 @@ ROOT=$PWD
 MODE=${1:-start}
 RUN=$ROOT/.run/$MODE
 PGBIN=/usr/lib/postgresql/15/bin
+# PostgreSQL's data lives where the postgres user can reach it, whatever folder holds the checkout.
+PGDATA=/var/lib/postgresql/plataformadocente-$MODE
 URL=http://127.0.0.1:8080/
 
 instalar() {
@@ -29,6 +31,10 @@ compilar() {
     if [ "$MODE" = test ]; then dotnet build tests/PlataformaDocente.Tests -nologo -v q; fi
 }
 
+postgres_ejecuta() {
+    (cd / && su postgres -c "$1")
+}
+
 esperar_puerto() {
     for _ in $(seq 1 120); do
         (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null && return 0
@@ -45,25 +51,24 @@ detener() {
         [ -f "$RUN/$p.pid" ] && kill "$(cat "$RUN/$p.pid")" 2>/dev/null
         rm -f "$RUN/$p.pid"
     done
-    [ -d "$RUN/pg" ] && su postgres -c "$PGBIN/pg_ctl -D '$RUN/pg' -m fast stop" >/dev/null 2>&1
+    [ -d "$PGDATA" ] && postgres_ejecuta "$PGBIN/pg_ctl -D '$PGDATA' -m fast stop" >/dev/null 2>&1
     set -e
 }
 
 iniciar() {
-    if [ "$MODE" = test ]; then rm -rf "$RUN"; fi
+    if [ "$MODE" = test ]; then rm -rf "$RUN" "$PGDATA"; fi
     mkdir -p "$RUN"
     for d in Documentos Descargas Informes Resoluciones PDF/AE/Temp PDF/PF/Temp PDF/COPIA/temp; do
         mkdir -p "src/App_Data/$d"
     done
-    chmod o+x "$ROOT/.run" "$RUN"
 
     # PostgreSQL, behind the SQL Server stand-in
-    if [ ! -d "$RUN/pg" ]; then
-        install -d -o postgres "$RUN/pg"
-        su postgres -c "$PGBIN/initdb -D '$RUN/pg' -A trust -U postgres" >/dev/null
+    if [ ! -d "$PGDATA" ]; then
+        install -d -o postgres "$PGDATA"
+        postgres_ejecuta "$PGBIN/initdb -D '$PGDATA' -A trust -U postgres" >/dev/null
     fi
-    su postgres -c "$PGBIN/pg_ctl -D '$RUN/pg' -l '$RUN/pg/server.log' -w \
-        -o '-p 54329 -k $RUN/pg -c listen_addresses=127.0.0.1' start" >/dev/null
+    postgres_ejecuta "$PGBIN/pg_ctl -D '$PGDATA' -l '$PGDATA/server.log' -w \
+        -o '-p 54329 -k $PGDATA -c listen_addresses=127.0.0.1' start" >/dev/null
 
     dotnet "$ROOT/.run/bin/SqlServer/SqlServer.dll" >"$RUN/sqlserver.log" 2>&1 &
     echo $! >"$RUN/sqlserver.pid"

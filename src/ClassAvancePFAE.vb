@@ -48,7 +48,7 @@ Public Class ClassAvancePFAE
         myConnection.Open()
 
         Dim stNomInformeAvance As String
-        ' The Temp\ folder and the file names are appended straight onto this value. It must
+        ' The Temp/ folder and the file names are appended straight onto this value. It must
         ' therefore end with a path separator, and a Temp folder must exist under it.
         Dim stPathDescarga As String = ConfigurationManager.AppSettings("pathDescargarPDFPF")
         Dim stNombre_archivo As String

@@ -5,7 +5,7 @@ Imports Solex.Base.Comun
 Imports Solex.Base.DataAccess
 
 ' Receives the file that cargar_documento posts from Tarea2, Tarea4 or T5: stores it under
-' PathDocumento<Año>\<IdEvaluacion>\, adds its PD_DOCUMENTO row (rec_ID_DOCUMENTO = 0) or replaces the
+' PathDocumento<Año>/<IdEvaluacion>/, adds its PD_DOCUMENTO row (rec_ID_DOCUMENTO = 0) or replaces the
 ' file of an existing one, and runs PD_ACT_ESTADO_AVANCE_<tabla>, as Fichas.EliminarDocumento does in reverse.
 Public Class SubirDocumento
     Implements IHttpHandler, IRequiresSessionState

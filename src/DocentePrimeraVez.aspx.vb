@@ -216,6 +216,7 @@ Public Class DocentePrimeraVez
             docenteBoset.SetBoolean("EXP_PRIMER_INGRESO", False)
 
             If docenteBoset.Save(1, True, Nothing) Then
+                oContext.Session("Primer_Ingreso") = 0
 
                 ' The reply is shaped as {"d":{"__error":"","__rowindex":"n","ROWSTAMP":"..."}},
                 ' and an empty __error means success.

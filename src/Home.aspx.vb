@@ -31,10 +31,6 @@ Public Class Home
             primeraVez.Value = Session("Primer_Ingreso")
             primeraVezMod.Value = Session("Primer_Ingreso_Mod")
 
-            'SE VE DE INMEDIATO SI EL PRIMER INGRESO DEL USUARIO ES VERDADERO O FALSO
-            If Session("Primer_Ingreso") = 1 Then
-                Session("Primer_Ingreso") = 0
-            End If
             dependencia.Value = Session("Dependencia")
 
             'Se cargan los banner

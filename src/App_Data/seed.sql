@@ -4,7 +4,7 @@
 -- | RUT typed      | LOGIN    | profile | use                                                          |
 -- | 12.345.678-5   | 12345678 | 8       | teacher A: EM / EAEMCN, MUN school, ID_ESTADO 2009; copy report rows |
 -- | 11.111.111-1   | 11111111 | 8       | teacher B: EMTP, PS school (PSAD group), ID_ESTADO 2003      |
--- | 22.222.222-2   | 22222222 | 8       | teacher C: PRIMER_INGRESO 1 (first visit)                    |
+-- | 22.222.222-2   | 22222222 | 8       | teacher C: PRIMER_INGRESO 1, FECHA_VALIDACION NULL (first visit) |
 -- | 33.333.333-3   | 33333333 | 8       | teacher D: password recovery / change (EMAIL set, FECHA_ULT_RESET NULL) |
 -- | 44.444.444-4   | 44444444 | 8       | teacher E: ID_ESTADO 2001 (suspended)                        |
 -- | 55.555.555-5   | 55555555 | 8       | teacher F: ID_ESTADO 2002 (exempt)                           |
@@ -49,7 +49,7 @@ GO
 SET IDENTITY_INSERT BO_USUARIO ON;
 INSERT INTO BO_USUARIO (ID_USUARIO, LOGIN, PASSWORD, SALT, EMAIL, NOMBRES, APELLIDOS, ID_PERFIL, ACTIVO, PRIMER_INGRESO, FECHA_ULT_RESET, FECHA_VALIDACION) VALUES (1, '12345678', 'vu5r74LWDSVQFuH3URJIyY7IEK1ny8TPF0EbeTzTB84=', 'yqLahc1rfPXegAoyFwiE3A==', 'ana.perez@example.com', 'Ana', 'Pérez Soto', 8, 1, 0, NULL, '2026-03-02T10:00:00');
 INSERT INTO BO_USUARIO (ID_USUARIO, LOGIN, PASSWORD, SALT, EMAIL, NOMBRES, APELLIDOS, ID_PERFIL, ACTIVO, PRIMER_INGRESO, FECHA_ULT_RESET, FECHA_VALIDACION) VALUES (2, '11111111', 'LqzF/J+ARPiH6qo58atcTYDtPWp4NefpP0vezKVHXUQ=', 'eNRFw/O1DrCm59v3HxfgMQ==', 'bernardo.munoz@example.com', 'Bernardo', 'Muñoz Lagos', 8, 1, 0, NULL, '2026-03-02T10:00:00');
-INSERT INTO BO_USUARIO (ID_USUARIO, LOGIN, PASSWORD, SALT, EMAIL, NOMBRES, APELLIDOS, ID_PERFIL, ACTIVO, PRIMER_INGRESO, FECHA_ULT_RESET, FECHA_VALIDACION) VALUES (3, '22222222', 'GEp3qjNPc8GBM/KFDwxYNRjvRrMTmibHkuiSZaKP3cU=', '2WnMPepu2vhNvDNVJaVgXg==', 'carla.gonzalez@example.com', 'Carla', 'González Vera', 8, 1, 1, NULL, '2026-03-02T10:00:00');
+INSERT INTO BO_USUARIO (ID_USUARIO, LOGIN, PASSWORD, SALT, EMAIL, NOMBRES, APELLIDOS, ID_PERFIL, ACTIVO, PRIMER_INGRESO, FECHA_ULT_RESET, FECHA_VALIDACION) VALUES (3, '22222222', 'GEp3qjNPc8GBM/KFDwxYNRjvRrMTmibHkuiSZaKP3cU=', '2WnMPepu2vhNvDNVJaVgXg==', 'carla.gonzalez@example.com', 'Carla', 'González Vera', 8, 1, 1, NULL, NULL);
 INSERT INTO BO_USUARIO (ID_USUARIO, LOGIN, PASSWORD, SALT, EMAIL, NOMBRES, APELLIDOS, ID_PERFIL, ACTIVO, PRIMER_INGRESO, FECHA_ULT_RESET, FECHA_VALIDACION) VALUES (4, '33333333', 'nsyfvpiIh7dDUBzdiVVy+hNNxSFavwc04UpatTZZ+Go=', 'WMN5hIRSMFlEWrM3ejvS1w==', 'daniel.contreras@example.com', 'Daniel', 'Contreras Ríos', 8, 1, 0, NULL, '2026-03-02T10:00:00');
 INSERT INTO BO_USUARIO (ID_USUARIO, LOGIN, PASSWORD, SALT, EMAIL, NOMBRES, APELLIDOS, ID_PERFIL, ACTIVO, PRIMER_INGRESO, FECHA_ULT_RESET, FECHA_VALIDACION) VALUES (5, '44444444', 'etJIlydCOofDGdqK7ZpQOnhwZeVF6jz9orHRfYbrcAo=', 'yCQC1iHvmb+7lC0qRDvWEw==', 'elena.silva@example.com', 'Elena', 'Silva Mora', 8, 1, 0, NULL, '2026-03-02T10:00:00');
 INSERT INTO BO_USUARIO (ID_USUARIO, LOGIN, PASSWORD, SALT, EMAIL, NOMBRES, APELLIDOS, ID_PERFIL, ACTIVO, PRIMER_INGRESO, FECHA_ULT_RESET, FECHA_VALIDACION) VALUES (6, '55555555', 'baHQxrTRYjBulaOO3lA2+ht5Fxz3CWlSSFwt8FfHWdw=', 'WXSvg0pVjGqHvrFiLOTFGw==', 'felipe.castro@example.com', 'Felipe', 'Castro Núñez', 8, 1, 0, NULL, '2026-03-02T10:00:00');

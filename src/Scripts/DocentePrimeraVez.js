@@ -7,6 +7,7 @@
 
     // The server reads neither repeated field, so both pairs are compared here.
     document.getElementById('btnGrabarDown').onclick = function () {
+        if (valor('primeraVez') === '1' && valor('password') === '') { mostrarError('Debe ingresar una contraseña.'); return; }
         if (valor('password') !== valor('password_reingresado')) { mostrarError('Las contraseñas son distintas.'); return; }
         if (valor('email') !== valor('email_reingresado')) { mostrarError('Los correos electrónicos son distintos.'); return; }
         llamarMetodo('DocentePrimeraVez.aspx/SaveData', { formVars: camposFormulario(form) }, function (r) {

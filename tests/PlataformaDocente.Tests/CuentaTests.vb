@@ -136,6 +136,8 @@ Public Class CuentaTests
         Try
             Assert.Equal("1", Oculto(web.Ingresar("22.222.222-2", "clave123", AHome), "primeraVez"))
             Dim pagina = web.Obtener(PrimeraVez)
+            Assert.Equal("1", Oculto(pagina, "primeraVez"))
+            Assert.Contains("mostrarError('Debe ingresar una contraseña.')", web.Obtener("Scripts/DocentePrimeraVez.js"))
             Assert.Contains("value=""Carla González Vera""", pagina)
             Assert.Contains("<option value=""9101"">Temuco</option>", pagina)
             Dim campos = {"sexo", "rdbHombre", "ANIO_NACIMIENTO", "1990", "email", Oculto(pagina, "email"), "numContac", Oculto(pagina, "numContac"),
@@ -144,12 +146,13 @@ Public Class CuentaTests
             Dim r = web.Metodo(PrimeraVez, "SaveData", New With {formVars})
             Assert.Equal("", CStr(r("__error")))
             Assert.Contains("¡IMPORTANTE!", CStr(web.Metodo(PrimeraVez, "MsjeImportante")("__body")))
-            Dim despues = Sitio.Consulta("SELECT d.SEXO, d.ID_COMUNA, u.PRIMER_INGRESO FROM BO_USUARIO u, BO_DOCENTE d WHERE d.ID_USUARIO = u.ID_USUARIO AND u.LOGIN = '22222222'").Rows(0)
+            Dim despues = Sitio.Consulta("SELECT d.SEXO, d.ID_COMUNA, u.PRIMER_INGRESO, u.FECHA_VALIDACION FROM BO_USUARIO u, BO_DOCENTE d WHERE d.ID_USUARIO = u.ID_USUARIO AND u.LOGIN = '22222222'").Rows(0)
             Assert.Equal({"M", "9101", "False"}, {CStr(despues(0)), CStr(despues(1)), CStr(despues(2))})
+            Assert.Equal(Date.Today, CDate(despues(3)).Date)
             Dim otro As New Sitio()
             Assert.Equal("0", Oculto(otro.Ingresar("22.222.222-2", "nueva789", AHome), "primeraVez"))
         Finally
-            Sitio.Consulta("UPDATE BO_USUARIO SET PASSWORD = @p0, SALT = @p1, PRIMER_INGRESO = @p2 WHERE LOGIN = '22222222'", antes("PASSWORD"), antes("SALT"), antes("PRIMER_INGRESO"))
+            Sitio.Consulta("UPDATE BO_USUARIO SET PASSWORD = @p0, SALT = @p1, PRIMER_INGRESO = @p2, FECHA_VALIDACION = NULL WHERE LOGIN = '22222222'", antes("PASSWORD"), antes("SALT"), antes("PRIMER_INGRESO"))
             Sitio.Consulta("UPDATE BO_DOCENTE SET TELEFONO2 = @p0, ID_COMUNA = @p1, SEXO = @p2, ANIO_NACIMIENTO = @p3, FECHA_ACTUALIZACION = @p4 WHERE RUT = 22222222",
                            antes("TELEFONO2"), antes("ID_COMUNA"), antes("SEXO"), antes("ANIO_NACIMIENTO"), antes("FECHA_ACTUALIZACION"))
         End Try

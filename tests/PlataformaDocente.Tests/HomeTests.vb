@@ -32,13 +32,6 @@ Public Class HomeTests
     End Sub
 
     <Fact>
-    Public Sub Home_PrimeraVisita_MarcaPrimeraVezSoloUnaVez()
-        Dim sitio As New Sitio()
-        Assert.Equal("1", Oculto(sitio.Ingresar("22.222.222-2", "clave123"), "primeraVez"))
-        Assert.Equal("0", Oculto(sitio.Obtener(Home), "primeraVez"))
-    End Sub
-
-    <Fact>
     Public Sub Manuales_SeDescarganConElNombreDelCliente()
         Dim sitio As New Sitio()
         Dim pagina = sitio.Ingresar("12.345.678-5", "clave123")

@@ -168,8 +168,9 @@ Namespace Solex.Base.DataAccess
 
         ''' <summary>
         ''' Writes the added, changed and deleted rows to NOMBRE_TABLA (EXP_ columns to TABLA_EXP), reads
-        ''' them back so identity and ROWSTAMP are fresh, and accepts the changes. On an error it returns
-        ''' False with ErrorMessage set and leaves the changes pending.
+        ''' them back so identity and ROWSTAMP are fresh, and accepts the changes. On an error, or when a
+        ''' row was saved by another session since it was read, it returns False with ErrorMessage set
+        ''' and leaves the changes pending.
         ''' </summary>
         Public Function Save(Optional ByVal mode As Integer = 1, Optional ByVal flag As Boolean = True, Optional ByVal ARTD As ARTD = 0) As Boolean
             _ErrorMessage = ""
@@ -380,7 +381,16 @@ Namespace Solex.Base.DataAccess
             Dim sets = cols.Select(Function(c, i) c.ColumnName.Substring(prefijo.Length) & " = @p" & i)
             Dim ps = Parametros(r, cols).ToList()
             ps.Add(New SqlParameter("@ID", valorClave))
-            Ejecutar("UPDATE " & destino & " SET " & String.Join(", ", sets) & " WHERE " & clave & " = @ID", False, ps.ToArray())
+            Dim sql = "UPDATE " & destino & " SET " & String.Join(", ", sets) & " WHERE " & clave & " = @ID"
+            ' A row of a table with ROWSTAMP is written only while its ROWSTAMP is still the one read.
+            Dim conRowstamp = prefijo = "" AndAlso columnasTabla.ContainsKey("ROWSTAMP") AndAlso r.Table.Columns.Contains("ROWSTAMP")
+            If conRowstamp Then
+                sql &= " AND ROWSTAMP = @ROWSTAMP"
+                ps.Add(New SqlParameter("@ROWSTAMP", SqlDbType.Binary, 8) With {.Value = r("ROWSTAMP", DataRowVersion.Original)})
+            End If
+            If CInt(Ejecutar(sql, False, ps.ToArray())) = 0 AndAlso conRowstamp Then
+                Throw New DBConcurrencyException("Los datos fueron modificados por otra sesión. Vuelva a cargar la página.")
+            End If
         End Sub
 
         Private Shared Function Parametros(ByVal r As DataRow, ByVal cols As List(Of DataColumn)) As SqlParameter()

@@ -76,6 +76,20 @@ Public Class FormulariosTests
     End Sub
 
     <Fact>
+    Public Sub GuardarSobreLoQueOtraSesionGuardoSeRechaza()
+        Dim docente = Sitio.Entrar(DocenteH)
+        Dim viejo = Campo(docente.Obtener(Ruta & "Tarea3.aspx"), "MyRowstamp")
+        Dim personal = Sitio.Entrar("9.999.999-3")
+        personal.Obtener("portada/Seleccionar.aspx")
+        personal.Metodo("portada/Seleccionar.aspx", "SeleccionarDocente", New With {.rut = DocenteH})
+        Dim html = personal.Obtener(Ruta & "Tarea3.aspx")
+        Assert.Equal("", CStr(Guardar(personal, "Tarea3.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {{"rec_T3_CARACT_ALUMNOS", "Del personal"}})("__error")))
+        Dim r = Guardar(docente, "Tarea3.aspx", viejo, New Dictionary(Of String, String) From {{"rec_T3_CARACT_ALUMNOS", "Del docente"}})
+        Assert.Equal("Los datos fueron modificados por otra sesión. Vuelva a cargar la página.", CStr(r("__error")))
+        Assert.Equal("Del personal", Campo(docente.Obtener(Ruta & "Tarea3.aspx"), "rec_T3_CARACT_ALUMNOS"))
+    End Sub
+
+    <Fact>
     Public Sub Tarea2GuardaTipoDeEvaluacion()
         Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Tarea2.aspx")

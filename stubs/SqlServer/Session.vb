@@ -30,9 +30,7 @@ Public Class Session
     Private _inTran As Boolean
     Private _tranId As Long
     Private Shared _tranCounter As Long
-    Private _noCount As Boolean
     Private _identityInsert As String
-    Private _rowCount As Long
 
     ' reply state: the last DONE is held back until it is known whether more follows
     Private _pending As (Token As Byte, Status As UShort, Cmd As UShort, Count As Long)?
@@ -135,11 +133,6 @@ Public Class Session
     End Function
 
     Private Sub Handle(msg As TdsMessage)
-        If msg.PacketType = PT_ATTENTION Then
-            _w.Done(TOK_DONE, DONE_ATTN, 0, 0)
-            _w.Flush()
-            Return
-        End If
         If (msg.Status And (ST_RESETCONNECTION Or ST_RESETCONNECTIONSKIPTRAN)) <> 0 Then ResetSession((msg.Status And ST_RESETCONNECTIONSKIPTRAN) <> 0)
         Dim p As New TdsParser(msg.Data)
         Try
@@ -183,7 +176,6 @@ Public Class Session
             End Try
             _inTran = False
         End If
-        _noCount = False
         _identityInsert = Nothing
         _w.EnvResetAck()
     End Sub
@@ -194,38 +186,18 @@ Public Class Session
         Dim kind = p.U16()
         Select Case kind
             Case 5 ' begin
-                Dim iso = p.U8()
-                BeginTran(iso)
+                BeginTran()
             Case 7, 8 ' commit, rollback
-                Dim name = p.BVarChar()
-                Dim flags = If(p.AtEnd, CByte(0), p.U8())
-                If kind = 8 AndAlso name <> "" AndAlso _inTran Then
-                    PgExec("ROLLBACK TO SAVEPOINT " & QuoteName(name))
-                Else
-                    EndTran(kind = 7)
-                End If
-                If (flags And 1) <> 0 Then
-                    Dim iso = p.U8()
-                    BeginTran(iso)
-                End If
-            Case 9 ' save
-                Dim name = p.BVarChar()
-                PgExec("SAVEPOINT " & QuoteName(name))
+                EndTran(kind = 7)
             Case Else
                 Throw New TdsError(50000, "Transaction request " & kind & " is not supported by the SQL Server stand-in.")
         End Select
         _w.Done(TOK_DONE, If(_inTran, DONE_INXACT, DONE_FINAL), 0, 0)
     End Sub
 
-    Private Sub BeginTran(iso As Integer)
-        Dim level = "READ COMMITTED"
-        Select Case iso
-            Case 3 : level = "REPEATABLE READ"
-            Case 4 : level = "SERIALIZABLE"
-            Case 5 : level = "REPEATABLE READ"
-        End Select
+    Private Sub BeginTran()
         If _inTran Then Return
-        PgExec("BEGIN ISOLATION LEVEL " & level)
+        PgExec("BEGIN ISOLATION LEVEL READ COMMITTED")
         _inTran = True
         _tranId = Threading.Interlocked.Increment(_tranCounter)
         _w.EnvBeginTran(_tranId)
@@ -288,12 +260,6 @@ Public Class Session
     Private Function CallProcedure(name As String, pars As List(Of TdsValue)) As Boolean
         _lastSql = Nothing
         Try
-            Dim kind As String = Nothing
-            Using c As New NpgsqlCommand("SELECT prokind::text FROM pg_proc p JOIN pg_namespace n ON n.oid = p.pronamespace WHERE n.nspname = 'public' AND p.proname = $1 LIMIT 1", _pg)
-                c.Parameters.Add(New NpgsqlParameter() With {.Value = name.ToLowerInvariant()})
-                kind = TryCast(c.ExecuteScalar(), String)
-            End Using
-            If kind Is Nothing Then Throw New TdsError(2812, "Could not find stored procedure '" & name & "'.")
             Dim args As New List(Of String)
             Dim vars As New Dictionary(Of String, Object)
             Dim order As New List(Of String)
@@ -304,8 +270,7 @@ Public Class Session
                 order.Add(key)
                 args.Add(VarName(p.Name) & " => $" & order.Count)
             Next
-            Dim sql = If(kind = "p", "CALL ", "SELECT * FROM ") & QuoteName(name) & "(" & String.Join(", ", args) & ")"
-            RunSql(sql, order, vars, 0)
+            RunSql("CALL " & QuoteName(name) & "(" & String.Join(", ", args) & ")", order, vars, 0)
             Return True
         Catch ex As Exception
             SendError(ex)
@@ -340,7 +305,7 @@ Public Class Session
     Private Sub Hold(cmd As UShort, count As Long, withCount As Boolean)
         FlushPending(True)
         Dim st As UShort = 0
-        If withCount AndAlso Not _noCount Then st = st Or DONE_COUNT
+        If withCount Then st = st Or DONE_COUNT
         _pending = (If(_inRpc, TOK_DONEINPROC, TOK_DONE), st, cmd, count)
     End Sub
 
@@ -375,18 +340,6 @@ Public Class Session
         If pe IsNot Nothing Then
             msg = pe.MessageText
             If pe.Detail IsNot Nothing AndAlso pe.SqlState.StartsWith("23") Then msg &= " " & pe.Detail
-            Select Case pe.SqlState
-                Case "23505" : number = 2627
-                Case "23503" : number = 547
-                Case "23502" : number = 515
-                Case "42P01" : number = 208
-                Case "42703" : number = 207
-                Case "42883" : number = 195
-                Case "22P02", "22007", "22008" : number = 245
-                Case "40P01" : number = 1205
-                Case "22001" : number = 8152
-                Case "42601" : number = 102
-            End Select
         ElseIf TypeOf ex Is TdsError Then
             number = DirectCast(ex, TdsError).Number
         End If
@@ -407,19 +360,6 @@ Public Class Session
 
     Private Sub RunStatement(s As TSqlStatement, vars As Dictionary(Of String, Object))
         Select Case True
-            Case TypeOf s Is PredicateSetStatement
-                Dim ps = DirectCast(s, PredicateSetStatement)
-                If (ps.Options And SetOptions.NoCount) <> 0 Then _noCount = ps.IsOn
-                Hold(0, 0, False)
-            Case TypeOf s Is SetCommandStatement
-                For Each c In DirectCast(s, SetCommandStatement).Commands
-                    Dim g = TryCast(c, GeneralSetCommand)
-                    If g IsNot Nothing AndAlso g.CommandType = GeneralSetCommandType.DateFormat Then
-                        Dim v = New Renderer(g).Render(g.Parameter).Trim("'"c).ToLowerInvariant()
-                        PgExec("SET DateStyle = 'ISO, " & If(v.StartsWith("d"), "DMY", If(v.StartsWith("y"), "YMD", "MDY")) & "'")
-                    End If
-                Next
-                Hold(0, 0, False)
             Case TypeOf s Is SetIdentityInsertStatement
                 Dim si = DirectCast(s, SetIdentityInsertStatement)
                 Dim table = ObjName(si.Table)
@@ -430,81 +370,18 @@ Public Class Session
                     _identityInsert = Nothing
                 End If
                 Hold(0, 0, False)
-            Case TypeOf s Is SetTransactionIsolationLevelStatement, TypeOf s Is UseStatement, TypeOf s Is SetOnOffStatement, TypeOf s Is PrintStatement
-                Hold(0, 0, False)
-            Case TypeOf s Is BeginTransactionStatement
-                BeginTran(2)
-                Hold(0, 0, False)
-            Case TypeOf s Is CommitTransactionStatement
-                EndTran(True)
-                Hold(0, 0, False)
-            Case TypeOf s Is RollbackTransactionStatement
-                EndTran(False)
-                Hold(0, 0, False)
-            Case TypeOf s Is DeclareVariableStatement
-                For Each d In DirectCast(s, DeclareVariableStatement).Declarations
-                    vars(d.VariableName.Value.ToLowerInvariant()) = If(d.Value Is Nothing, Nothing, Evaluate(d.Value, vars))
-                Next
-            Case TypeOf s Is SetVariableStatement
-                Dim sv = DirectCast(s, SetVariableStatement)
-                vars(sv.Variable.Name.ToLowerInvariant()) = Evaluate(sv.Expression, vars)
-            Case TypeOf s Is IfStatement
-                Dim i = DirectCast(s, IfStatement)
-                Dim r As New Renderer(s)
-                Dim cond = r.Render(i.Predicate)
-                Dim v = RunScalar("SELECT CASE WHEN " & cond & " THEN 1 ELSE 0 END", r, vars)
-                If CInt(v) = 1 Then
-                    RunStatement(i.ThenStatement, vars)
-                ElseIf i.ElseStatement IsNot Nothing Then
-                    RunStatement(i.ElseStatement, vars)
-                End If
-            Case TypeOf s Is BeginEndBlockStatement
-                For Each inner In DirectCast(s, BeginEndBlockStatement).StatementList.Statements
-                    RunStatement(inner, vars)
-                Next
-            Case TypeOf s Is CreateProcedureStatement, TypeOf s Is CreateOrAlterProcedureStatement, TypeOf s Is AlterProcedureStatement
+            Case TypeOf s Is CreateProcedureStatement
                 RunDdl(New Renderer(s).ProcedureText(DirectCast(s, ProcedureStatementBody)))
             Case TypeOf s Is FunctionStatementBody
                 RunDdl(New Renderer(s).FunctionText(DirectCast(s, FunctionStatementBody)))
-            Case TypeOf s Is ExecuteStatement
-                Dim r = New Renderer(s) With {.GlobalValue = AddressOf GlobalValue}
-                RunSql(r.CallText(DirectCast(s, ExecuteStatement)), r.Params, vars, 0)
-            Case TypeOf s Is SelectStatement AndAlso IsAssignment(DirectCast(s, SelectStatement))
-                Dim q = DirectCast(DirectCast(s, SelectStatement).QueryExpression, QuerySpecification)
-                Dim r = New Renderer(s) With {.GlobalValue = AddressOf GlobalValue}
-                Dim sql = r.Render(s)
-                Using c = MakeCommand(sql, r.Params, vars)
-                    Using rd = c.ExecuteReader()
-                        While rd.Read()
-                            For k = 0 To q.SelectElements.Count - 1
-                                vars(DirectCast(q.SelectElements(k), SelectSetVariable).Variable.Name.ToLowerInvariant()) = If(rd.IsDBNull(k), Nothing, rd.GetValue(k))
-                            Next
-                        End While
-                    End Using
-                End Using
-            Case TypeOf s Is CreateTableStatement, TypeOf s Is ViewStatementBody, TypeOf s Is CreateIndexStatement,
-                 TypeOf s Is AlterTableStatement, TypeOf s Is DropObjectsStatement, TypeOf s Is CreateSchemaStatement
-                Dim r = New Renderer(s) With {.GlobalValue = AddressOf GlobalValue}
-                Dim sql = r.Render(s)
-                If TypeOf s Is CreateOrAlterViewStatement Then
-                    sql = "CREATE OR REPLACE VIEW" & sql.Substring(sql.IndexOf(" VIEW", StringComparison.OrdinalIgnoreCase) + 5)
-                ElseIf TypeOf s Is AlterViewStatement Then
-                    sql = "CREATE OR REPLACE VIEW" & sql.Substring(sql.IndexOf(" VIEW", StringComparison.OrdinalIgnoreCase) + 5)
-                ElseIf TypeOf s Is AlterTableConstraintModificationStatement Then
-                    Hold(0, 0, False)
-                    Return
-                ElseIf TypeOf s Is AlterTableAddTableElementStatement Then
-                    sql = Text.RegularExpressions.Regex.Replace(sql, "\s+WITH\s+(NO)?CHECK\s+ADD\b", " ADD", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                ElseIf TypeOf s Is CreateSchemaStatement Then
-                    Hold(0, 0, False)
-                    Return
-                End If
-                RunDdl(sql)
+            Case TypeOf s Is CreateTableStatement, TypeOf s Is ViewStatementBody
+                Dim r = New Renderer(s)
+                RunDdl(r.Render(s))
                 For Each a In r.After
                     RunDdl(a)
                 Next
             Case Else
-                Dim r = New Renderer(s) With {.GlobalValue = AddressOf GlobalValue}
+                Dim r = New Renderer(s)
                 Dim sql = r.Render(s)
                 Dim cmd As UShort = 0
                 If TypeOf s Is SelectStatement Then cmd = &HC1
@@ -516,32 +393,6 @@ Public Class Session
                 If insTable IsNot Nothing AndAlso insTable = _identityInsert Then SyncIdentity(insTable)
         End Select
     End Sub
-
-    Private Shared Function IsAssignment(s As SelectStatement) As Boolean
-        Dim q = TryCast(s.QueryExpression, QuerySpecification)
-        Return q IsNot Nothing AndAlso q.SelectElements.Count > 0 AndAlso q.SelectElements.All(Function(e) TypeOf e Is SelectSetVariable)
-    End Function
-
-    Private Function GlobalValue(name As String) As String
-        Select Case name
-            Case "@@ROWCOUNT" : Return _rowCount.ToString()
-            Case "@@TRANCOUNT" : Return If(_inTran, "1", "0")
-            Case "@@ERROR" : Return "0"
-            Case Else : Return "NULL"
-        End Select
-    End Function
-
-    Private Function Evaluate(e As ScalarExpression, vars As Dictionary(Of String, Object)) As Object
-        Dim r = New Renderer(e) With {.GlobalValue = AddressOf GlobalValue}
-        Return RunScalar("SELECT " & r.Render(e), r, vars)
-    End Function
-
-    Private Function RunScalar(sql As String, r As Renderer, vars As Dictionary(Of String, Object)) As Object
-        Using c = MakeCommand(sql, r.Params, vars)
-            Dim v = c.ExecuteScalar()
-            Return If(TypeOf v Is DBNull, Nothing, v)
-        End Using
-    End Function
 
     Private Sub SyncIdentity(table As String)
         Using c As New NpgsqlCommand("SELECT a.attname FROM pg_attribute a WHERE a.attrelid = to_regclass($1) AND a.attidentity <> '' AND a.attnum > 0", _pg)
@@ -587,9 +438,6 @@ Public Class Session
         Select Case True
             Case TypeOf v Is Boolean : s = If(CBool(v), "1", "0")
             Case TypeOf v Is DateTime : s = DirectCast(v, DateTime).ToString("yyyy-MM-dd HH:mm:ss.ffffff", CultureInfo.InvariantCulture)
-            Case TypeOf v Is DateTimeOffset : s = DirectCast(v, DateTimeOffset).ToString("yyyy-MM-dd HH:mm:ss.ffffffzzz", CultureInfo.InvariantCulture)
-            Case TypeOf v Is Double : s = DirectCast(v, Double).ToString("R", CultureInfo.InvariantCulture)
-            Case TypeOf v Is Single : s = DirectCast(v, Single).ToString("R", CultureInfo.InvariantCulture)
             Case TypeOf v Is IFormattable : s = DirectCast(v, IFormattable).ToString(Nothing, CultureInfo.InvariantCulture)
             Case Else : s = v.ToString()
         End Select
@@ -601,10 +449,8 @@ Public Class Session
     ''' <summary>Runs one PostgreSQL statement and sends its result set or row count. Inside a transaction a
     ''' savepoint keeps the transaction usable after an error, as SQL Server does.</summary>
     Private _lastSql As String
-    Private Shared ReadOnly Trace As Boolean = Environment.GetEnvironmentVariable("SQLSTANDIN_TRACE") = "1"
 
     Private Sub RunSql(sql As String, names As List(Of String), vars As Dictionary(Of String, Object), curCmd As UShort)
-        If Trace Then Console.WriteLine("[pg] " & sql)
         _lastSql = sql
         If _inTran Then PgExec("SAVEPOINT tsql_stmt")
         Try
@@ -612,12 +458,9 @@ Public Class Session
                 Using rd = c.ExecuteReader()
                     Do
                         If rd.FieldCount > 0 Then
-                            Dim n = SendResultSet(rd)
-                            _rowCount = n
-                            Hold(If(curCmd = 0, CUShort(&HC1), curCmd), n, True)
+                            Hold(If(curCmd = 0, CUShort(&HC1), curCmd), SendResultSet(rd), True)
                         Else
-                            _rowCount = Math.Max(rd.RecordsAffected, 0)
-                            Hold(curCmd, _rowCount, curCmd <> 0 AndAlso curCmd <> &HC1)
+                            Hold(curCmd, Math.Max(rd.RecordsAffected, 0), curCmd <> 0 AndAlso curCmd <> &HC1)
                         End If
                     Loop While rd.NextResult()
                 End Using

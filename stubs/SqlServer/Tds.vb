@@ -14,16 +14,13 @@ End Class
 ''' <summary>A value received from the client (RPC parameter), with the TDS type it came as.</summary>
 Public Class TdsValue
     Public Name As String
-    Public TypeCode As Byte
-    Public Value As Object      ' Nothing = NULL; Integer/Long/Short/Byte/Boolean/Decimal/Double/Single/String/DateTime/DateTimeOffset/TimeSpan/Byte()/Guid
-    Public IsOutput As Boolean
+    Public Value As Object      ' Nothing = NULL; Integer/Long/Boolean/String/DateTime/Byte()
 End Class
 
 Public Module TdsConst
     Public Const PT_SQLBATCH As Byte = 1
     Public Const PT_RPC As Byte = 3
     Public Const PT_REPLY As Byte = 4
-    Public Const PT_ATTENTION As Byte = 6
     Public Const PT_TRANSMGR As Byte = 14
     Public Const PT_LOGIN7 As Byte = 16
     Public Const PT_PRELOGIN As Byte = 18
@@ -37,7 +34,6 @@ Public Module TdsConst
     Public Const DONE_ERROR As UShort = 2
     Public Const DONE_INXACT As UShort = 4
     Public Const DONE_COUNT As UShort = &H10
-    Public Const DONE_ATTN As UShort = &H20
 
     Public Const TOK_DONE As Byte = &HFD
     Public Const TOK_DONEPROC As Byte = &HFE
@@ -210,9 +206,6 @@ Public Class TdsWriter
         Raw(New Byte() {13, 0, &H10, &H0})     ' server version 13.0.4096
     End Sub
 
-    Public Sub Info(number As Integer, msg As String, Optional cls As Byte = 0)
-        Message(&HAB, number, 1, cls, msg)
-    End Sub
     Public Sub [Error](number As Integer, state As Byte, cls As Byte, msg As String)
         Message(&HAA, number, state, cls, msg)
     End Sub
@@ -280,9 +273,6 @@ Public Class TdsParser
     Public Function U16() As Integer
         Dim v = _d(Pos) Or (CInt(_d(Pos + 1)) << 8) : Pos += 2 : Return v
     End Function
-    Public Function U16BE() As Integer
-        Dim v = (CInt(_d(Pos)) << 8) Or _d(Pos + 1) : Pos += 2 : Return v
-    End Function
     Public Function I32() As Integer
         Dim v = BitConverter.ToInt32(_d, Pos) : Pos += 4 : Return v
     End Function
@@ -306,9 +296,6 @@ Public Class TdsParser
     Public Function BVarChar() As String
         Return Unicode(U8())
     End Function
-    Public Function UsVarChar() As String
-        Return Unicode(U16())
-    End Function
     Public Function Rest() As Byte()
         Return Bytes(_d.Length - Pos)
     End Function
@@ -329,113 +316,32 @@ Public Class TdsParser
         Return descriptor
     End Function
 
-    ''' <summary>Reads one RPC parameter: name, status, TYPE_INFO and value.</summary>
+    ''' <summary>Reads one RPC parameter: name, status, TYPE_INFO and value, of the types the site sends.</summary>
     Public Function Param() As TdsValue
         Dim p As New TdsValue()
         p.Name = BVarChar()
-        Dim status = U8()
-        p.IsOutput = (status And 1) <> 0
+        U8() ' status
         Dim t = U8()
-        p.TypeCode = t
         Select Case t
-            Case &H30 : p.Value = U8()                           ' INT1
-            Case &H32 : p.Value = U8() <> 0                      ' BIT
-            Case &H34 : p.Value = CShort(U16())                  ' INT2
-            Case &H38 : p.Value = I32()                          ' INT4
-            Case &H7F : p.Value = I64()                          ' INT8
-            Case &H3B : p.Value = BitConverter.ToSingle(Bytes(4), 0)
-            Case &H3E : p.Value = BitConverter.ToDouble(Bytes(8), 0)
-            Case &H3D : p.Value = ReadDateTime(8)
-            Case &H3A : p.Value = ReadDateTime(4)
-            Case &H3C : p.Value = ReadMoney(8)
-            Case &H7A : p.Value = ReadMoney(4)
-            Case &H26, &H68, &H6D, &H6F, &H6E, &H24             ' INTN BITN FLTN DATETIMN MONEYN GUID
+            Case &H26, &H68, &H6F                               ' INTN BITN DATETIMN
                 U8() ' max length
                 Dim len = U8()
                 If len = 0 Then
                     p.Value = Nothing
+                ElseIf t = &H26 Then
+                    p.Value = If(len = 4, CObj(I32()), CObj(I64()))
+                ElseIf t = &H68 Then
+                    p.Value = U8() <> 0
                 Else
-                    Select Case t
-                        Case &H26
-                            Select Case len
-                                Case 1 : p.Value = U8()
-                                Case 2 : p.Value = CShort(U16())
-                                Case 4 : p.Value = I32()
-                                Case Else : p.Value = I64()
-                            End Select
-                        Case &H68 : p.Value = U8() <> 0
-                        Case &H6D : p.Value = If(len = 4, CDbl(BitConverter.ToSingle(Bytes(4), 0)), BitConverter.ToDouble(Bytes(8), 0))
-                        Case &H6F : p.Value = ReadDateTime(len)
-                        Case &H6E : p.Value = ReadMoney(len)
-                        Case &H24 : p.Value = New Guid(Bytes(16))
-                    End Select
+                    p.Value = ReadDateTime()
                 End If
-            Case &H6A, &H6C, &H37, &H3F                           ' DECIMALN NUMERICN
-                U8()
-                U8() ' precision
-                Dim scale = U8()
-                Dim len = U8()
-                If len = 0 Then
-                    p.Value = Nothing
-                Else
-                    Dim sign = U8()
-                    Dim mag = Bytes(len - 1)
-                    Dim big As New System.Numerics.BigInteger(mag.Concat(New Byte() {0}).ToArray())
-                    Dim dec = CDec(big.ToString())
-                    For i = 1 To scale : dec /= 10D : Next
-                    p.Value = If(sign = 0, -dec, dec)
-                End If
-            Case &H28                                            ' DATEN
-                Dim len = U8()
-                p.Value = If(len = 0, Nothing, CObj(ReadDate()))
-            Case &H29, &H2A, &H2B                                ' TIMEN DATETIME2N DATETIMEOFFSETN
-                Dim scale = U8()
-                Dim len = U8()
-                If len = 0 Then
-                    p.Value = Nothing
-                Else
-                    Dim tlen = If(scale <= 2, 3, If(scale <= 4, 4, 5))
-                    Dim tb = Bytes(tlen)
-                    Dim ticksRaw As Long = 0
-                    For i = tlen - 1 To 0 Step -1 : ticksRaw = (ticksRaw << 8) Or tb(i) : Next
-                    For i = scale To 6 : ticksRaw *= 10 : Next
-                    Dim tod = TimeSpan.FromTicks(ticksRaw)
-                    If t = &H29 Then
-                        p.Value = tod
-                    ElseIf t = &H2A Then
-                        p.Value = DateTime.SpecifyKind(ReadDate().Add(tod), DateTimeKind.Unspecified)
-                    Else
-                        Dim utc = ReadDate().Add(tod)
-                        Dim offMin = CShort(U16())
-                        p.Value = New DateTimeOffset(utc.AddMinutes(offMin), TimeSpan.FromMinutes(offMin))
-                    End If
-                End If
-            Case &HE7, &HEF, &HA7, &HAF                           ' NVARCHAR NCHAR VARCHAR CHAR
+            Case &HE7                                            ' NVARCHAR
                 Dim maxLen = U16()
                 Bytes(5) ' collation
                 Dim raw As Byte() = If(maxLen = &HFFFF, ReadPlp(), ReadUShortLen())
-                If raw Is Nothing Then
-                    p.Value = Nothing
-                ElseIf t = &HE7 OrElse t = &HEF Then
-                    p.Value = Encoding.Unicode.GetString(raw)
-                Else
-                    p.Value = Encoding.Latin1.GetString(raw)
-                End If
-            Case &HA5, &HAD                                      ' VARBINARY BINARY
-                Dim maxLen = U16()
-                p.Value = If(maxLen = &HFFFF, ReadPlp(), ReadUShortLen())
-            Case &H63, &H23, &H22                                ' NTEXT TEXT IMAGE
-                I32() ' max length
-                If t <> &H22 Then Bytes(5)
-                Dim numParts = U8()
-                For i = 1 To numParts : UsVarChar() : Next
-                Dim len = I32()
-                If len = -1 Then
-                    p.Value = Nothing
-                Else
-                    Dim raw = Bytes(len)
-                    p.Value = If(t = &H63, CObj(Encoding.Unicode.GetString(raw)), If(t = &H23, CObj(Encoding.Latin1.GetString(raw)), raw))
-                End If
+                p.Value = If(raw Is Nothing, Nothing, Encoding.Unicode.GetString(raw))
+            Case &HAD                                            ' BINARY (ROWSTAMP)
+                p.Value = If(U16() = &HFFFF, ReadPlp(), ReadUShortLen())
             Case Else
                 Throw New NotSupportedException("TDS parameter type 0x" & t.ToString("X2") & " is not supported by the stand-in.")
         End Select
@@ -461,27 +367,9 @@ Public Class TdsParser
         Return ms.ToArray()
     End Function
 
-    Private Function ReadDateTime(len As Integer) As DateTime
-        If len = 4 Then
-            Dim days = U16()
-            Dim mins = U16()
-            Return New DateTime(1900, 1, 1).AddDays(days).AddMinutes(mins)
-        End If
+    Private Function ReadDateTime() As DateTime
         Dim d = I32()
         Dim ticks = U32()
         Return New DateTime(1900, 1, 1).AddDays(d).AddTicks(CLng(Math.Round(ticks * 10000000.0 / 300.0)))
-    End Function
-
-    Private Function ReadMoney(len As Integer) As Decimal
-        If len = 4 Then Return I32() / 10000D
-        Dim hi = I32()
-        Dim lo = U32()
-        Return ((CLng(hi) << 32) Or lo) / 10000D
-    End Function
-
-    Private Function ReadDate() As DateTime
-        Dim b = Bytes(3)
-        Dim days = b(0) Or (CInt(b(1)) << 8) Or (CInt(b(2)) << 16)
-        Return New DateTime(1, 1, 1).AddDays(days)
     End Function
 End Class

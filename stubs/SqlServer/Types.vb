@@ -1,23 +1,18 @@
 ' Stand-in for Microsoft SQL Server (part of the TDS listener): answers with SQL Server's types. PostgreSQL result
-' columns are described in COLMETADATA as INT/BIGINT/SMALLINT, BIT (columns of the tsql_bit domain), DECIMAL,
-' FLOAT, DATETIME, NVARCHAR, VARBINARY or BINARY(8) (rowversion), with column names in upper case.
+' columns are described in COLMETADATA as INT/BIGINT, BIT (columns of the tsql_bit domain), DECIMAL, DATETIME,
+' NVARCHAR or BINARY(8) (rowversion), with column names in upper case.
 Imports System.Numerics
 Imports System.Text
 Imports Npgsql
 
 Public Enum ColKind
-    Int1
-    Int2
     Int4
     Int8
     Bit
     Dec
-    Flt
     DateTime
     NVarChar
     NVarCharMax
-    VarBinary
-    VarBinaryMax
     RowVersion
 End Enum
 
@@ -30,7 +25,7 @@ End Class
 
 Public Module Types
     Public ConnString As String
-    Private ReadOnly _rels As New Dictionary(Of UInteger, Dictionary(Of Integer, (Typ As String, Ident As Boolean)))
+    Private ReadOnly _rels As New Dictionary(Of UInteger, HashSet(Of Integer))
     Private ReadOnly _lock As New Object()
 
     Public Sub Invalidate()
@@ -39,57 +34,46 @@ Public Module Types
         End SyncLock
     End Sub
 
-    ''' <summary>Declared type name and identity flag of a column of a table or view (from pg_attribute, cached).</summary>
-    Private Function Facts(relid As UInteger, attnum As Integer) As (Typ As String, Ident As Boolean)
-        If relid = 0 Then Return (Nothing, False)
+    ''' <summary>True for an identity column of a table (from pg_attribute, cached).</summary>
+    Private Function IsIdentity(relid As UInteger, attnum As Integer) As Boolean
+        If relid = 0 Then Return False
         SyncLock _lock
-            Dim cols As Dictionary(Of Integer, (Typ As String, Ident As Boolean)) = Nothing
+            Dim cols As HashSet(Of Integer) = Nothing
             If Not _rels.TryGetValue(relid, cols) Then
-                cols = New Dictionary(Of Integer, (Typ As String, Ident As Boolean))
+                cols = New HashSet(Of Integer)
                 Using c As New NpgsqlConnection(ConnString)
                     c.Open()
-                    Using cmd As New NpgsqlCommand("SELECT a.attnum::int, t.typname::text, a.attidentity <> '' FROM pg_attribute a JOIN pg_type t ON t.oid = a.atttypid WHERE a.attrelid = $1 AND a.attnum > 0", c)
+                    Using cmd As New NpgsqlCommand("SELECT a.attnum::int FROM pg_attribute a WHERE a.attrelid = $1 AND a.attnum > 0 AND a.attidentity <> ''", c)
                         cmd.Parameters.Add(New NpgsqlParameter() With {.Value = relid, .NpgsqlDbType = NpgsqlTypes.NpgsqlDbType.Oid})
                         Using rd = cmd.ExecuteReader()
                             While rd.Read()
-                                cols(rd.GetInt32(0)) = (rd.GetString(1), rd.GetBoolean(2))
+                                cols.Add(rd.GetInt32(0))
                             End While
                         End Using
                     End Using
                 End Using
                 _rels(relid) = cols
             End If
-            Dim f As (Typ As String, Ident As Boolean) = Nothing
-            If cols.TryGetValue(attnum, f) Then Return f
-            Return (Nothing, False)
+            Return cols.Contains(attnum)
         End SyncLock
     End Function
 
     Public Function Describe(name As String, pgType As String, relid As UInteger, attnum As Integer, values As IEnumerable(Of Object)) As ColumnInfo
         Dim c As New ColumnInfo With {.Name = If(name = "?column?", "", name.ToUpperInvariant())}
         Dim t = pgType.ToLowerInvariant()
-        Dim f = Facts(relid, attnum)
-        c.Identity = f.Ident
+        c.Identity = IsIdentity(relid, attnum)
         Select Case True
-            Case t = "smallint"
-                c.Kind = If(f.Typ = "tsql_bit", ColKind.Bit, ColKind.Int2)
+            Case t = "smallint" : c.Kind = ColKind.Bit
             Case t = "integer" : c.Kind = ColKind.Int4
             Case t = "bigint" : c.Kind = ColKind.Int8
-            Case t = "boolean" : c.Kind = ColKind.Bit
             Case t.StartsWith("numeric")
                 c.Kind = ColKind.Dec
                 c.Scale = 0
                 For Each v In values
                     If TypeOf v Is Decimal Then c.Scale = Math.Max(c.Scale, CInt((Decimal.GetBits(DirectCast(v, Decimal))(3) >> 16) And &HFF))
                 Next
-            Case t = "real", t = "double precision" : c.Kind = ColKind.Flt
-            Case t.StartsWith("timestamp"), t = "date" : c.Kind = ColKind.DateTime
-            Case t = "bytea"
-                If f.Typ = "tsql_rowversion" Then
-                    c.Kind = ColKind.RowVersion
-                Else
-                    c.Kind = If(values.Any(Function(v) TypeOf v Is Byte() AndAlso DirectCast(v, Byte()).Length > 8000), ColKind.VarBinaryMax, ColKind.VarBinary)
-                End If
+            Case t.StartsWith("timestamp") : c.Kind = ColKind.DateTime
+            Case t = "bytea" : c.Kind = ColKind.RowVersion
             Case Else
                 c.Kind = If(values.Any(Function(v) v IsNot Nothing AndAlso v.ToString().Length > 4000), ColKind.NVarCharMax, ColKind.NVarChar)
         End Select
@@ -107,17 +91,13 @@ Public Module Types
                 w.U16(&H9) ' nullable, updatable unknown
             End If
             Select Case c.Kind
-                Case ColKind.Int2 : w.U8(&H26) : w.U8(2)
                 Case ColKind.Int4 : w.U8(&H26) : w.U8(4)
                 Case ColKind.Int8 : w.U8(&H26) : w.U8(8)
                 Case ColKind.Bit : w.U8(&H68) : w.U8(1)
                 Case ColKind.Dec : w.U8(&H6A) : w.U8(17) : w.U8(38) : w.U8(CByte(c.Scale))
-                Case ColKind.Flt : w.U8(&H6D) : w.U8(8)
                 Case ColKind.DateTime : w.U8(&H6F) : w.U8(8)
                 Case ColKind.NVarChar : w.U8(&HE7) : w.U16(8000) : w.Raw(Collation)
                 Case ColKind.NVarCharMax : w.U8(&HE7) : w.U16(&HFFFF) : w.Raw(Collation)
-                Case ColKind.VarBinary : w.U8(&HA5) : w.U16(8000)
-                Case ColKind.VarBinaryMax : w.U8(&HA5) : w.U16(&HFFFF)
                 Case ColKind.RowVersion : w.U8(&HAD) : w.U16(8)
             End Select
             w.BVarChar(c.Name)
@@ -126,18 +106,14 @@ Public Module Types
 
     Public Sub WriteValue(w As TdsWriter, c As ColumnInfo, v As Object)
         Select Case c.Kind
-            Case ColKind.Int2, ColKind.Int4, ColKind.Int8
+            Case ColKind.Int4, ColKind.Int8
                 If v Is Nothing Then w.U8(0) : Return
                 Dim l = Convert.ToInt64(v)
-                Select Case c.Kind
-                    Case ColKind.Int2 : w.U8(2) : w.U16(CInt(l) And &HFFFF)
-                    Case ColKind.Int4 : w.U8(4) : w.I32(CInt(l))
-                    Case Else : w.U8(8) : w.I64(l)
-                End Select
+                If c.Kind = ColKind.Int4 Then w.U8(4) : w.I32(CInt(l)) Else w.U8(8) : w.I64(l)
             Case ColKind.Bit
                 If v Is Nothing Then w.U8(0) : Return
                 w.U8(1)
-                w.U8(If(TypeOf v Is Boolean, If(CBool(v), CByte(1), CByte(0)), If(Convert.ToInt64(v) <> 0, CByte(1), CByte(0))))
+                w.U8(If(Convert.ToInt64(v) <> 0, CByte(1), CByte(0)))
             Case ColKind.Dec
                 If v Is Nothing Then w.U8(0) : Return
                 Dim d = Convert.ToDecimal(v)
@@ -149,22 +125,9 @@ Public Module Types
                 w.U8(17)
                 w.U8(If(d < 0, CByte(0), CByte(1)))
                 w.Raw(mag)
-            Case ColKind.Flt
-                If v Is Nothing Then w.U8(0) : Return
-                w.U8(8) : w.Raw(BitConverter.GetBytes(Convert.ToDouble(v)))
             Case ColKind.DateTime
                 If v Is Nothing Then w.U8(0) : Return
-                Dim dt As DateTime
-                If TypeOf v Is DateTime Then
-                    dt = DirectCast(v, DateTime)
-                    If dt.Kind = DateTimeKind.Utc Then dt = dt.ToLocalTime()
-                ElseIf TypeOf v Is DateOnly Then
-                    dt = DirectCast(v, DateOnly).ToDateTime(TimeOnly.MinValue)
-                ElseIf TypeOf v Is DateTimeOffset Then
-                    dt = DirectCast(v, DateTimeOffset).LocalDateTime
-                Else
-                    dt = Convert.ToDateTime(v)
-                End If
+                Dim dt = DirectCast(v, DateTime)
                 Dim days = CInt((dt.Date - New DateTime(1900, 1, 1)).TotalDays)
                 Dim ticks = CLng(Math.Round(dt.TimeOfDay.Ticks / 10000000.0 * 300.0))
                 If ticks >= 25920000 Then days += 1 : ticks = 0
@@ -173,18 +136,18 @@ Public Module Types
                 If v Is Nothing Then w.U16(&HFFFF) : Return
                 Dim b = Encoding.Unicode.GetBytes(AsText(v))
                 w.U16(b.Length) : w.Raw(b)
-            Case ColKind.VarBinary, ColKind.RowVersion
+            Case ColKind.RowVersion
                 If v Is Nothing Then w.U16(&HFFFF) : Return
                 Dim b = DirectCast(v, Byte())
-                If c.Kind = ColKind.RowVersion AndAlso b.Length <> 8 Then
+                If b.Length <> 8 Then
                     Dim p(7) As Byte
                     Array.Copy(b, 0, p, Math.Max(0, 8 - b.Length), Math.Min(8, b.Length))
                     b = p
                 End If
                 w.U16(b.Length) : w.Raw(b)
-            Case ColKind.NVarCharMax, ColKind.VarBinaryMax
+            Case ColKind.NVarCharMax
                 If v Is Nothing Then w.I64(-1) : Return
-                Dim b = If(c.Kind = ColKind.VarBinaryMax, DirectCast(v, Byte()), Encoding.Unicode.GetBytes(AsText(v)))
+                Dim b = Encoding.Unicode.GetBytes(AsText(v))
                 w.I64(b.Length)
                 If b.Length > 0 Then w.I32(b.Length) : w.Raw(b)
                 w.I32(0)

@@ -1,6 +1,5 @@
 // First-visit page (portada/DocentePrimeraVez.aspx): saves the teacher's data, then shows the notice.
 (function () {
-    function valor(id) { return document.getElementById(id).value; }
     var form = document.getElementById('formPrincipal');
 
     if (valor('MensajeError')) { mostrarError(valor('MensajeError')); }

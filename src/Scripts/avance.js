@@ -57,10 +57,6 @@
         });
     }
 
-    function alClic(id, accion) {
-        var el = document.getElementById(id);
-        if (el) { el.onclick = accion; }
-    }
     alClic(ae ? 'Button1' : 'btnGuardar', guardar);
     alClic(ae ? 'Button2' : 'btnImprimir', imprimir);
     alClic('btnGuardar2', guardar);

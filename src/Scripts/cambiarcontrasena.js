@@ -1,6 +1,5 @@
 // Password change page reached from the recovery mail (cambiarcontrasena.aspx?aux=...&ap=...).
 (function () {
-    function valor(id) { return document.getElementById(id).value; }
     var aceptar = document.getElementById('btn_ACEPTAR');
     if (!aceptar) { return; }
 

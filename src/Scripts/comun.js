@@ -1,4 +1,9 @@
-// Shared by every page: calls page methods, collects form fields and posts downloads.
+// Shared by every page: calls page methods, collects form fields, posts downloads and finds elements.
+
+function $id(id) { return document.getElementById(id); }
+function valor(id) { var e = $id(id); return e ? e.value : ''; }
+function mostrar(id, visible) { var e = $id(id); if (e) { e.style.display = visible ? '' : 'none'; } }
+function alClic(id, accion) { var e = $id(id); if (e) { e.onclick = accion; } }
 
 // Calls a page method (POST Page.aspx/Method with a JSON body) and hands listo the object the
 // method wrote: its "d" member (with any members written beside it) when it has one, else the whole object.
@@ -55,4 +60,15 @@ function mostrarError(texto) {
     var div = document.createElement('div');
     div.innerHTML = texto;
     alert(div.textContent || div.innerText || texto);
+}
+
+// Fichas.aspx/validar_evaluacion: the session may now hold another teacher's evaluation (staff switched
+// teacher in another tab); then the user goes back to Home.
+function validar_evaluacion(idEvaluacion, continuar) {
+    llamarMetodo('Fichas.aspx/validar_evaluacion', { idEvaluacion: String(idEvaluacion) }, function (r) {
+        if (r.__Estado === 'S') { continuar(); return; }
+        if (r.__error) { mostrarError(r.__error); return; }
+        mostrarError('La sesión corresponde ahora a otra evaluación. Vuelva a abrir la ficha desde el inicio.');
+        window.top.location.href = '../../portada/home.aspx';
+    });
 }

@@ -12,16 +12,6 @@ function avisoFicha(texto) {
     alerta.style.display = texto ? 'block' : 'none';
 }
 
-// The session may now hold another teacher's evaluation (staff switched teacher in another tab).
-function validar_evaluacion(idEvaluacion, continuar) {
-    llamarMetodo('Fichas.aspx/validar_evaluacion', { idEvaluacion: String(idEvaluacion) }, function (r) {
-        if (r.__Estado === 'S') { continuar(); return; }
-        if (r.__error) { mostrarError(r.__error); return; }
-        mostrarError('La sesión corresponde ahora a otra evaluación. Vuelva a abrir la ficha desde el inicio.');
-        window.top.location.href = '../../portada/home.aspx';
-    });
-}
-
 function abrir_ficha(ficha) {
     if (!paginasFicha[ficha]) { return; }
     avisoFicha('');

@@ -4,9 +4,6 @@
 
 var paginaActual = window.location.pathname.split('/').pop();
 
-function $id(id) { return document.getElementById(id); }
-function valor(id) { var e = $id(id); return e ? e.value : ''; }
-function mostrar(id, visible) { var e = $id(id); if (e) { e.style.display = visible ? '' : 'none'; } }
 function marcado(id) { var e = $id(id); return !!(e && e.checked); }
 
 function mostrarMensaje(texto, esError) {
@@ -16,19 +13,9 @@ function mostrarMensaje(texto, esError) {
     div.style.display = texto ? 'block' : 'none';
 }
 
-// Fichas.aspx/validar_evaluacion: the page still belongs to the evaluation the session holds.
-function validarEvaluacion(continuar) {
-    llamarMetodo('Fichas.aspx/validar_evaluacion', { idEvaluacion: valor('rec_ID_EVALUACION') }, function (r) {
-        if (r.__Estado === 'S') { continuar(); return; }
-        if (r.__error) { mostrarMensaje(r.__error, true); return; }
-        mostrarError('La sesión corresponde ahora a otra evaluación. Vuelva a abrir la ficha desde el inicio.');
-        window.top.location.href = '../../portada/home.aspx';
-    });
-}
-
 function guardar() {
     if (this.hasAttribute('disabled') || valor('acceso') !== 'E') { return; }
-    validarEvaluacion(function () {
+    validar_evaluacion(valor('rec_ID_EVALUACION'), function () {
         if (valor('rec_NOMBRE_TABLA') === 'AE') { armarRespuestasAE(); }
         var campos = camposFormulario($id('frmRegistry')).filter(function (c) { return c.name.indexOf('__') !== 0; });
         llamarMetodo(paginaActual + '/SaveData', { mode: valor('boRegistryMode'), formVars: campos }, function (r) {
@@ -129,7 +116,6 @@ function descargar_documento(idDocumento) {
 }
 
 function eliminar_documento(idDocumento, idTabla, tabla, idAplicacion, tipoMaterial, callback) {
-    if (!window.confirm('¿Desea eliminar el archivo?')) { return; }
     var datos = { idDocumento: String(idDocumento), idTabla: String(idTabla), Tabla: tabla, idApliccion: String(idAplicacion) };
     llamarMetodo('Fichas.aspx/EliminarDocumento', datos, function (r) {
         if (r.__error) { mostrarMensaje(r.__error, true); return; }

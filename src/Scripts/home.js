@@ -5,10 +5,6 @@ var URL_FICHAS = '../Formularios/Fichas/Fichas.aspx';
 var EXTENSION_AYUDA = '.pdf';
 var copia = { filas: [], inicio: 0, largo: 10, eco: 0 };
 
-function $id(id) { return document.getElementById(id); }
-function mostrar(id, visible) { $id(id).style.display = visible ? 'block' : 'none'; }
-function alClic(id, accion) { $id(id).addEventListener('click', accion); }
-
 // AE asks Fichas about the self-assessment dates, T1..T5 about the portfolio dates.
 function abrirFicha(ficha) {
     llamarMetodo(URL_FICHAS + '/fnValidarIngreso', { _Ficha: ficha === 'AE' ? 'AE' : 'PF' }, function (r) {
@@ -45,7 +41,6 @@ function abrirAutorizacion() {
 // 1 = autorizo, 2 = no autorizo: 0 is the stored "not answered yet".
 function guardarAutorizacion() {
     var autoriza = $id('rdAutorizo').checked ? 1 : ($id('rdNoAutorizo').checked ? 2 : 0);
-    if (autoriza === 0) { mostrarError('Seleccione una opción.'); return; }
     llamarMetodo('home.aspx/SaveDataFormAutorizacion', { autoriza: autoriza }, function (r) {
         if (r.__error) { mostrarError(r.__error); return; }
         $id('MostrarFormAutorizacion').value = '0';

@@ -7,7 +7,7 @@
     <style>
         body { font-family: Arial, sans-serif; margin: 1em; }
         .botonPF { margin: 0.3em; }
-        .dialogo { display: none; position: fixed; top: 5%; left: 10%; width: 80%; max-height: 85%; overflow: auto;
+        .dialogo { position: fixed; top: 5%; left: 10%; width: 80%; max-height: 85%; overflow: auto;
                    background: #fff; border: 1px solid #666; padding: 1em; box-shadow: 0 0 1em #888; }
         .copiaLado { display: flex; gap: 1em; }
         .copiaLado > div { flex: 1; }
@@ -61,7 +61,7 @@
         </table>
         <div id="banner4" runat="server"></div>
 
-        <div id="dlgAutorizacion" class="dialogo">
+        <div id="dlgAutorizacion" class="dialogo" style="display: none">
             <h3>Autorización de uso y almacenamiento de datos</h3>
             <p>Con fecha <span id="lblformAutor_Fecha"></span> de <span id="lblformAutor_Mes"></span>,
                 yo, <span id="lblformAutor_Nombre"></span>, RUT <span id="lblformAutor_Rut"></span>:</p>
@@ -72,7 +72,7 @@
             <button type="button" id="btnCerrarAutorizacion">Cerrar</button>
         </div>
 
-        <div id="dlgInformeCopia" class="dialogo">
+        <div id="dlgInformeCopia" class="dialogo" style="display: none">
             <h3>Informe comparativo de evidencias</h3>
             <table id="tblInformeCopia">
                 <thead><tr><th>Docente</th><th>Período</th><th>T1</th><th>T2</th><th>T3</th><th>T4</th><th>T5</th></tr></thead>
@@ -85,12 +85,12 @@
             <span id="lblGenerando"></span>
         </div>
 
-        <div id="dlgCopia" class="dialogo">
+        <div id="dlgCopia" class="dialogo" style="display: none">
             <div id="divCopia"></div>
             <button type="button" id="btnCerrarCopia">Cerrar</button>
         </div>
 
-        <div id="dlgAtencion" class="dialogo">
+        <div id="dlgAtencion" class="dialogo" style="display: none">
             <div id="divAtencion"></div>
             <button type="button" id="btnCerrarAtencion">Cerrar</button>
         </div>

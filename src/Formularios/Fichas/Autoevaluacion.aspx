@@ -12,7 +12,7 @@
     <form id="frmRegistry" onsubmit="return false;">
         <h2>Autoevaluación</h2>
         <div id="mensaje" class="mensaje"></div>
-        <img id="guardar1" runat="server" class="guardar" alt="Guardar" title="Guardar" src="data:image/svg+xml;charset=utf-8,%3Csvg xmlns='http://www.w3.org/2000/svg' width='96' height='28'%3E%3Crect width='96' height='28' rx='4' fill='%231f4e79'/%3E%3Ctext x='48' y='19' font-family='Arial' font-size='14' fill='white' text-anchor='middle'%3EGuardar%3C/text%3E%3C/svg%3E" />
+        <img id="guardar1" runat="server" class="guardar" alt="Guardar" title="Guardar" src="../../Imagenes/Guardar.png" />
         <div id="divDetalle">
             <fieldset>
                 <legend>Pregunta 1</legend>
@@ -168,7 +168,7 @@
                 <textarea id="rec_AE_FUND_APORTE" runat="server"></textarea>
             </div>
         </div>
-        <img id="guardar2" runat="server" class="guardar" alt="Guardar" title="Guardar" src="data:image/svg+xml;charset=utf-8,%3Csvg xmlns='http://www.w3.org/2000/svg' width='96' height='28'%3E%3Crect width='96' height='28' rx='4' fill='%231f4e79'/%3E%3Ctext x='48' y='19' font-family='Arial' font-size='14' fill='white' text-anchor='middle'%3EGuardar%3C/text%3E%3C/svg%3E" />
+        <img id="guardar2" runat="server" class="guardar" alt="Guardar" title="Guardar" src="../../Imagenes/Guardar.png" />
         <input type="hidden" id="rec_ID_PERIODO" runat="server" />
         <input type="hidden" id="rec_RUT_DOCENTE" runat="server" />
         <input type="hidden" id="rec_ID_EVALUACION" runat="server" />

@@ -13,7 +13,7 @@
         <h2>Tarea 4: Clase</h2>
         <div id="mensaje" class="mensaje"></div>
         <button type="button" id="desempeno">Ver desempeño esperado</button>
-        <img id="guardar1" runat="server" class="guardar" alt="Guardar" title="Guardar" src="data:image/svg+xml;charset=utf-8,%3Csvg xmlns='http://www.w3.org/2000/svg' width='96' height='28'%3E%3Crect width='96' height='28' rx='4' fill='%231f4e79'/%3E%3Ctext x='48' y='19' font-family='Arial' font-size='14' fill='white' text-anchor='middle'%3EGuardar%3C/text%3E%3C/svg%3E" />
+        <img id="guardar1" runat="server" class="guardar" alt="Guardar" title="Guardar" src="../../Imagenes/Guardar.png" />
         <div id="divDetalle">
             <table id="tb_T4_ASIGNATURA"><tr>
                 <td><label for="rec_T4_ASIGNATURA_EAEMCN">Asignatura</label></td>
@@ -56,7 +56,7 @@
             <div id="TablaRecursosTP" data-material="REC"></div>
             <button type="button" class="agregar" data-material="REC" data-lista="TablaRecursosTP">Adjuntar archivo</button>
         </div>
-        <img id="guardar2" runat="server" class="guardar" alt="Guardar" title="Guardar" src="data:image/svg+xml;charset=utf-8,%3Csvg xmlns='http://www.w3.org/2000/svg' width='96' height='28'%3E%3Crect width='96' height='28' rx='4' fill='%231f4e79'/%3E%3Ctext x='48' y='19' font-family='Arial' font-size='14' fill='white' text-anchor='middle'%3EGuardar%3C/text%3E%3C/svg%3E" />
+        <img id="guardar2" runat="server" class="guardar" alt="Guardar" title="Guardar" src="../../Imagenes/Guardar.png" />
         <input type="hidden" id="rec_ID_PERIODO" runat="server" />
         <input type="hidden" id="rec_RUT_DOCENTE" runat="server" />
         <input type="hidden" id="rec_ID_EVALUACION" runat="server" />

@@ -1047,7 +1047,7 @@ Public Class Home
                 Tablamodelo.AppendChild(rowClone)
             Next
 
-            For Each tabla In CloneBody.ChildElements
+            For Each tabla As OpenXmlElement In CloneBody.ChildElements
                 Dim cloneTabla = tabla.CloneNode(True)
                 cuerpo.Append(cloneTabla)
             Next

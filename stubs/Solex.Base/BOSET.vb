@@ -238,12 +238,9 @@ Namespace Solex.Base.DataAccess
         Public Sub ExecuteSp(ByVal name As String, ByVal params() As BoParameter)
             Dim lista As New List(Of SqlParameter)
             For Each p In params
-                Dim sp As New SqlParameter(p.Name, If(p.Type = BoType.String, SqlDbType.NVarChar, SqlDbType.Int))
+                Dim sp As New SqlParameter(p.Name, SqlDbType.Int)
                 If p.Value Is Nothing OrElse IsDBNull(p.Value) OrElse p.Value.ToString() = "" Then
                     sp.Value = DBNull.Value
-                ElseIf p.Type = BoType.String Then
-                    sp.Size = p.Size
-                    sp.Value = p.Value.ToString()
                 Else
                     sp.Value = CInt(p.Value)
                 End If
@@ -400,17 +397,9 @@ Namespace Solex.Base.DataAccess
         Private Shared Function TipoSql(ByVal t As Type) As SqlDbType
             Select Case Type.GetTypeCode(t)
                 Case TypeCode.Int32 : Return SqlDbType.Int
-                Case TypeCode.Int16 : Return SqlDbType.SmallInt
-                Case TypeCode.Int64 : Return SqlDbType.BigInt
-                Case TypeCode.Byte : Return SqlDbType.TinyInt
                 Case TypeCode.Boolean : Return SqlDbType.Bit
                 Case TypeCode.DateTime : Return SqlDbType.DateTime
-                Case TypeCode.Decimal : Return SqlDbType.Decimal
-                Case TypeCode.Double : Return SqlDbType.Float
-                Case TypeCode.Single : Return SqlDbType.Real
             End Select
-            If t Is GetType(Byte()) Then Return SqlDbType.VarBinary
-            If t Is GetType(Guid) Then Return SqlDbType.UniqueIdentifier
             Return SqlDbType.NVarChar
         End Function
 

@@ -11,7 +11,6 @@ Imports System.Text
 Namespace Solex.Base.DataAccess
 
     Public Enum BoType
-        [String] = 1
         [Integer] = 2
         Int = 2
         Number = 2

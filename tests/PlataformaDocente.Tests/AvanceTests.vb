@@ -49,11 +49,6 @@ Public Class AvanceTests
         End Try
     End Sub
 
-    Private Shared Function Descargar(sitio As Sitio, tipo As String, nombre As String) As Byte()
-        Dim campos As New Dictionary(Of String, String) From {{"Tipo", tipo}, {"NombreServidor", nombre}, {"NombreCliente", nombre}}
-        Return sitio.Descargar(campos).Content.ReadAsByteArrayAsync().Result
-    End Function
-
     Private Shared ReadOnly Respuestas As New Dictionary(Of String, String) From {
         {"rec_AE_P1_T", "1234C"}, {"rec_AE_P2_T", "12_4D"}, {"rec_AE_FUND_CONS_CONTEXT", "Curso numeroso en jornada vespertina."}}
 
@@ -90,24 +85,15 @@ Public Class AvanceTests
     End Sub
 
     <Fact>
-    Public Sub InformePF_TraeElInformeCompleto()
-        Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
-        sitio.Obtener(PF)
-        Dim r = sitio.Metodo(PF, "Informe_AvancePF")
-        Assert.Equal("", CStr(r("__error")))
-        Assert.Contains("12345678-5", CStr(r("__body")))
-        Assert.Contains("El curso tiene 32 estudiantes", CStr(r("__body")))
-    End Sub
-
-    <Fact>
     Public Sub GuardarHTML_SeDescargaConElInforme()
         Dim sitio As Sitio = Sitio.Entrar("12.345.678-5")
         sitio.Obtener(PF)
         sitio.Metodo(PF, "Informe_AvancePF")
         Dim r = sitio.Metodo(PF, "GuardarHTML")
         Assert.Equal("", CStr(r("__error")))
-        Dim html = Text.Encoding.UTF8.GetString(Descargar(sitio, "2", CStr(r("__NombreServidor"))))
+        Dim html = Text.Encoding.UTF8.GetString(sitio.Descargar("2", CStr(r("__NombreServidor")), "x").Content.ReadAsByteArrayAsync().Result)
         Assert.StartsWith("<html>", html)
+        Assert.Contains("12345678-5", html)
         Assert.Contains("El curso tiene 32 estudiantes", html)
     End Sub
 
@@ -119,7 +105,7 @@ Public Class AvanceTests
                                    Dim r = sitio.Metodo(AE, "descargaPDFAE")
                                    Assert.Equal("", CStr(r("__error")))
                                    Assert.Equal("2019_12345678_AvanceAE.pdf", CStr(r("__NombreServidor")))
-                                   Dim texto = Sitio.TextoPdf(Descargar(sitio, "5", CStr(r("__NombreServidor"))))
+                                   Dim texto = Sitio.TextoPdf(sitio.Descargar("5", CStr(r("__NombreServidor")), "x").Content.ReadAsByteArrayAsync().Result)
                                    Assert.Contains("12345678-5", texto)
                                    Assert.Contains("Pérez", texto)
                                    Assert.Contains("Competente", texto)
@@ -133,7 +119,7 @@ Public Class AvanceTests
         sitio.Obtener(PF)
         Dim r = sitio.Metodo(PF, "descargaPDFPF")
         Assert.Equal("", CStr(r("__error")))
-        Dim texto = Sitio.TextoPdf(Descargar(sitio, "6", CStr(r("__NombreServidor"))))
+        Dim texto = Sitio.TextoPdf(sitio.Descargar("6", CStr(r("__NombreServidor")), "x").Content.ReadAsByteArrayAsync().Result)
         Assert.Contains("12345678-5", texto)
         Assert.Contains("El curso tiene 32 estudiantes", texto)
         Assert.DoesNotContain("slx", texto, StringComparison.OrdinalIgnoreCase)

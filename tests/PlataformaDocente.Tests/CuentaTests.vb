@@ -15,10 +15,6 @@ Public Class CuentaTests
     Private Const PrimeraVez As String = "portada/DocentePrimeraVez.aspx"
     Private Const Seleccionar As String = "portada/Seleccionar.aspx"
 
-    Private Shared Function Oculto(html As String, id As String) As String
-        Return WebUtility.HtmlDecode(Regex.Match(html, "<input[^>]*id=""" & id & """[^>]*value=""([^""]*)""").Groups(1).Value)
-    End Function
-
     Private Shared Function Etiqueta(html As String) As String
         Return WebUtility.HtmlDecode(Regex.Match(html, "<span id=""loginLabel"">([^<]*)<").Groups(1).Value)
     End Function
@@ -97,8 +93,8 @@ Public Class CuentaTests
         Try
             Dim pagina = web.Obtener("cambiarcontrasena.aspx?aux=4&ap=" & CStr(antes("PASSWORD")).Replace("+", "*"))
             Assert.Contains("value=""33333333-3""", pagina)
-            Assert.Equal(Sitio.Base & "inicio.aspx", Oculto(pagina, "localurl"))
-            Dim aux = Oculto(pagina, "aux"), ap = Oculto(pagina, "ap")
+            Assert.Equal(Sitio.Base & "inicio.aspx", Sitio.Campo(pagina, "localurl"))
+            Dim aux = Sitio.Campo(pagina, "aux"), ap = Sitio.Campo(pagina, "ap")
             Assert.Equal("Debe ingresar una contraseña distinta a la actual.", CStr(CambiarClave(web, "clave123", "clave123", aux, ap)("__error")))
             Assert.Equal("Información actualizada correctamente.", CStr(CambiarClave(web, "nueva456", "nueva456", aux, ap)("__message")))
             Assert.StartsWith("Cambio de contraseña", CStr(UltimoCorreo("daniel.contreras@example.com")("ASUNTO")))
@@ -134,14 +130,14 @@ Public Class CuentaTests
                                    "FROM BO_USUARIO u, BO_DOCENTE d WHERE d.ID_USUARIO = u.ID_USUARIO AND u.LOGIN = '22222222'").Rows(0)
         Dim web As New Sitio()
         Try
-            Assert.Equal("1", Oculto(web.Ingresar("22.222.222-2", "clave123", AHome), "primeraVez"))
+            Assert.Equal("1", Sitio.Campo(web.Ingresar("22.222.222-2", "clave123", AHome), "primeraVez"))
             Dim pagina = web.Obtener(PrimeraVez)
-            Assert.Equal("1", Oculto(pagina, "primeraVez"))
+            Assert.Equal("1", Sitio.Campo(pagina, "primeraVez"))
             Assert.Contains("mostrarError('Debe ingresar una contraseña.')", web.Obtener("Scripts/DocentePrimeraVez.js"))
             Assert.Contains("value=""Carla González Vera""", pagina)
             Assert.Contains("<option value=""9101"">Temuco</option>", pagina)
-            Dim campos = {"sexo", "rdbHombre", "ANIO_NACIMIENTO", "1990", "email", Oculto(pagina, "email"), "numContac", Oculto(pagina, "numContac"),
-                          "numContac2", "+56 2 2222 0000", "direccion", Oculto(pagina, "direccion"), "Dd1_Comunas", "9101", "password", "nueva789"}
+            Dim campos = {"sexo", "rdbHombre", "ANIO_NACIMIENTO", "1990", "email", Sitio.Campo(pagina, "email"), "numContac", Sitio.Campo(pagina, "numContac"),
+                          "numContac2", "+56 2 2222 0000", "direccion", Sitio.Campo(pagina, "direccion"), "Dd1_Comunas", "9101", "password", "nueva789"}
             Dim formVars = Enumerable.Range(0, campos.Length \ 2).Select(Function(i) New With {.name = campos(2 * i), .value = campos(2 * i + 1)})
             Dim r = web.Metodo(PrimeraVez, "SaveData", New With {formVars})
             Assert.Equal("", CStr(r("__error")))
@@ -150,7 +146,7 @@ Public Class CuentaTests
             Assert.Equal({"M", "9101", "False"}, {CStr(despues(0)), CStr(despues(1)), CStr(despues(2))})
             Assert.Equal(Date.Today, CDate(despues(3)).Date)
             Dim otro As New Sitio()
-            Assert.Equal("0", Oculto(otro.Ingresar("22.222.222-2", "nueva789", AHome), "primeraVez"))
+            Assert.Equal("0", Sitio.Campo(otro.Ingresar("22.222.222-2", "nueva789", AHome), "primeraVez"))
         Finally
             Sitio.Consulta("UPDATE BO_USUARIO SET PASSWORD = @p0, SALT = @p1, PRIMER_INGRESO = @p2, FECHA_VALIDACION = NULL WHERE LOGIN = '22222222'", antes("PASSWORD"), antes("SALT"), antes("PRIMER_INGRESO"))
             Sitio.Consulta("UPDATE BO_DOCENTE SET TELEFONO2 = @p0, ID_COMUNA = @p1, SEXO = @p2, ANIO_NACIMIENTO = @p3, FECHA_ACTUALIZACION = @p4 WHERE RUT = 22222222",

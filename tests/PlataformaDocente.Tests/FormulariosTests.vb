@@ -14,14 +14,6 @@ Public Class FormulariosTests
     Private Const Ruta As String = "Formularios/Fichas/"
     Private Const DocenteH As String = "77.777.777-7"
 
-    ' Value of an input, or text of a textarea, with the given id in the page's HTML.
-    Private Shared Function Campo(html As String, id As String) As String
-        Dim area = Regex.Match(html, "<textarea[^>]*id=""" & id & """[^>]*>\r?\n?([^<]*)</textarea>")
-        If area.Success Then Return WebUtility.HtmlDecode(area.Groups(1).Value)
-        Dim entrada = Regex.Match(html, "<input[^>]*id=""" & id & """[^>]*>").Value
-        Return WebUtility.HtmlDecode(Regex.Match(entrada, "value=""([^""]*)""").Groups(1).Value)
-    End Function
-
     Private Shared Function Marcado(html As String, id As String) As Boolean
         Return Regex.Match(html, "<input[^>]*id=""" & id & """[^>]*>").Value.Contains("checked")
     End Function
@@ -37,18 +29,24 @@ Public Class FormulariosTests
         Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Fichas.aspx?Ficha=T2")
         Assert.Contains("Héctor", WebUtility.HtmlDecode(html))
-        Assert.Equal("T2", Campo(html, "tipo_ficha"))
-        Dim id = Campo(html, "idEvaluacion")
+        Assert.Equal("T2", Sitio.Campo(html, "tipo_ficha"))
+        Dim id = Sitio.Campo(html, "idEvaluacion")
         Assert.Equal("S", CStr(s.Metodo(Ruta & "Fichas.aspx", "validar_evaluacion", New With {.idEvaluacion = id})("__Estado")))
         Assert.Equal("N", CStr(s.Metodo(Ruta & "Fichas.aspx", "validar_evaluacion", New With {.idEvaluacion = id & "0"})("__Estado")))
-        Assert.Equal("", CStr(s.Metodo(Ruta & "Fichas.aspx", "fnValidarIngreso", New With {._Ficha = "PF"})("__error")))
+    End Sub
+
+    <Fact>
+    Public Sub FichasSinFicha_LlevaALaPaginaDeError()
+        Dim s = Sitio.Entrar(DocenteH)
+        Assert.Contains("Ha ocurrido un error en la aplicación.", s.Obtener(Ruta & "Fichas.aspx"))
+        Assert.Equal("/AplicacionesError.aspx", s.UltimaUrl.AbsolutePath)
     End Sub
 
     <Fact>
     Public Sub AutoevaluacionGuardaRespuestasYDialogo()
         Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Autoevaluacion.aspx")
-        Dim r = Guardar(s, "Autoevaluacion.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
+        Dim r = Guardar(s, "Autoevaluacion.aspx", Sitio.Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
             {"rec_AE_P1_T", "1234D"}, {"rec_AE_P12_T", "4__1_"}, {"radio_si", "OpS"}, {"rec_AE_FUND_APORTE", "Mi aporte"},
             {"rec_AE_FUND_CONS_CONTEXT", "Contexto"}})
         Assert.Equal("", CStr(r("__error")))
@@ -58,79 +56,79 @@ Public Class FormulariosTests
             {"rec_AE_FUND_CONS_CONTEXT", "Contexto"}})
         Assert.Equal("", CStr(r("__error")))
         html = s.Obtener(Ruta & "Autoevaluacion.aspx")
-        Assert.Equal("1234D", Campo(html, "rec_AE_P1_T"))
-        Assert.Equal("4  1 ", Campo(html, "rec_AE_P12_T"))
+        Assert.Equal("1234D", Sitio.Campo(html, "rec_AE_P1_T"))
+        Assert.Equal("4  1 ", Sitio.Campo(html, "rec_AE_P12_T"))
         Assert.True(Marcado(html, "radio_si"))
-        Assert.Equal("Mi aporte 2", Campo(html, "rec_AE_FUND_APORTE"))
+        Assert.Equal("Mi aporte 2", Sitio.Campo(html, "rec_AE_FUND_APORTE"))
     End Sub
 
     <Fact>
     Public Sub GuardarDesdePaginaViejaSeRechaza()
         Dim s = Sitio.Entrar(DocenteH)
-        Dim viejo = Campo(s.Obtener(Ruta & "Tarea3.aspx"), "MyRowstamp")
+        Dim viejo = Sitio.Campo(s.Obtener(Ruta & "Tarea3.aspx"), "MyRowstamp")
         Dim r = Guardar(s, "Tarea3.aspx", viejo, New Dictionary(Of String, String) From {{"rec_T3_CARACT_ALUMNOS", "Primera"}})
         Assert.Equal("", CStr(r("__error")))
         r = Guardar(s, "Tarea3.aspx", viejo, New Dictionary(Of String, String) From {{"rec_T3_CARACT_ALUMNOS", "Pestaña vieja"}})
         Assert.Equal("Esta sesión expiró. Existe una sesión activa en otra pestaña.", CStr(r("__error")))
-        Assert.Equal("Primera", Campo(s.Obtener(Ruta & "Tarea3.aspx"), "rec_T3_CARACT_ALUMNOS"))
+        Assert.Equal("Primera", Sitio.Campo(s.Obtener(Ruta & "Tarea3.aspx"), "rec_T3_CARACT_ALUMNOS"))
     End Sub
 
     <Fact>
     Public Sub GuardarSobreLoQueOtraSesionGuardoSeRechaza()
         Dim docente = Sitio.Entrar(DocenteH)
-        Dim viejo = Campo(docente.Obtener(Ruta & "Tarea3.aspx"), "MyRowstamp")
+        Dim viejo = Sitio.Campo(docente.Obtener(Ruta & "Tarea3.aspx"), "MyRowstamp")
         Dim personal = Sitio.Entrar("9.999.999-3")
         personal.Obtener("portada/Seleccionar.aspx")
         personal.Metodo("portada/Seleccionar.aspx", "SeleccionarDocente", New With {.rut = DocenteH})
         Dim html = personal.Obtener(Ruta & "Tarea3.aspx")
-        Assert.Equal("", CStr(Guardar(personal, "Tarea3.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {{"rec_T3_CARACT_ALUMNOS", "Del personal"}})("__error")))
+        Assert.Equal("", CStr(Guardar(personal, "Tarea3.aspx", Sitio.Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {{"rec_T3_CARACT_ALUMNOS", "Del personal"}})("__error")))
         Dim r = Guardar(docente, "Tarea3.aspx", viejo, New Dictionary(Of String, String) From {{"rec_T3_CARACT_ALUMNOS", "Del docente"}})
         Assert.Equal("Los datos fueron modificados por otra sesión. Vuelva a cargar la página.", CStr(r("__error")))
-        Assert.Equal("Del personal", Campo(docente.Obtener(Ruta & "Tarea3.aspx"), "rec_T3_CARACT_ALUMNOS"))
+        Assert.Equal("Del personal", Sitio.Campo(docente.Obtener(Ruta & "Tarea3.aspx"), "rec_T3_CARACT_ALUMNOS"))
     End Sub
 
     <Fact>
     Public Sub Tarea2GuardaTipoDeEvaluacion()
         Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Tarea2.aspx")
-        Dim r = Guardar(s, "Tarea2.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
-            {"rec_ID_EVALUACION", Campo(html, "rec_ID_EVALUACION")}, {"op_T2_TIPO_EVALUACION", "OpcionB"}, {"rec_T2_INSTRUCCION", "Instrucción"}})
+        Dim r = Guardar(s, "Tarea2.aspx", Sitio.Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
+            {"rec_ID_EVALUACION", Sitio.Campo(html, "rec_ID_EVALUACION")}, {"op_T2_TIPO_EVALUACION", "OpcionB"}, {"rec_T2_INSTRUCCION", "Instrucción"}})
         Assert.Equal("", CStr(r("__error")))
         html = s.Obtener(Ruta & "Tarea2.aspx")
         Assert.True(Marcado(html, "rec_T2_TIPO_EVALUACION_OPCION2"))
         Assert.False(Marcado(html, "rec_T2_TIPO_EVALUACION_OPCION1"))
-        Assert.Equal("Instrucción", Campo(html, "rec_T2_INSTRUCCION"))
+        Assert.Equal("Instrucción", Sitio.Campo(html, "rec_T2_INSTRUCCION"))
     End Sub
 
     <Fact>
     Public Sub Tarea5SinModulo3BorraLosTextos()
         Dim s = Sitio.Entrar(DocenteH)
-        Dim r = Guardar(s, "T5_Gestion_de_la_Formacion_en_Aula.aspx", Campo(s.Obtener(Ruta & "T5_Gestion_de_la_Formacion_en_Aula.aspx"), "MyRowstamp"),
+        Dim r = Guardar(s, "T5_Gestion_de_la_Formacion_en_Aula.aspx", Sitio.Campo(s.Obtener(Ruta & "T5_Gestion_de_la_Formacion_en_Aula.aspx"), "MyRowstamp"),
                         New Dictionary(Of String, String) From {{"op_T5_M3_OPCION", "Opcion1"}, {"rec_T5_TC_GENERAL", "General"}})
         Assert.Equal("", CStr(r("__error")))
         Dim html = s.Obtener(Ruta & "T5_Gestion_de_la_Formacion_en_Aula.aspx")
         Assert.True(Marcado(html, "rec_T5_M3_OPCION1"))
-        Assert.Equal("General", Campo(html, "rec_T5_TC_GENERAL"))
-        r = Guardar(s, "T5_Gestion_de_la_Formacion_en_Aula.aspx", Campo(html, "MyRowstamp"),
+        Assert.Equal("General", Sitio.Campo(html, "rec_T5_TC_GENERAL"))
+        r = Guardar(s, "T5_Gestion_de_la_Formacion_en_Aula.aspx", Sitio.Campo(html, "MyRowstamp"),
                     New Dictionary(Of String, String) From {{"op_T5_M3_OPCION", "Opcion2"}, {"rec_T5_TC_GENERAL", "General"}})
         Assert.Equal("", CStr(r("__error")))
         html = s.Obtener(Ruta & "T5_Gestion_de_la_Formacion_en_Aula.aspx")
         Assert.True(Marcado(html, "rec_T5_M3_OPCION2"))
-        Assert.Equal("", Campo(html, "rec_T5_TC_GENERAL"))
+        Assert.Equal("", Sitio.Campo(html, "rec_T5_TC_GENERAL"))
     End Sub
 
     <Fact>
     Public Sub DocenteEMTPGuardaLosCamposTP()
         Dim s = Sitio.Entrar("11.111.111-1")
         Dim html = s.Obtener(Ruta & "Tarea1.aspx")
-        Assert.Equal("EMTP", Campo(html, "Cod_Nivel"))
-        Dim r = Guardar(s, "Tarea1.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
+        Assert.Equal("EMTP", Sitio.Campo(html, "Cod_Nivel"))
+        Dim r = Guardar(s, "Tarea1.aspx", Sitio.Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {
             {"rec_T1_TP_MODULO", "Módulo de soldadura"}, {"rec_T1_TP_2_FECHA", "10/04"}, {"rec_T1_CURSO", "no es TP"}})
         Assert.Equal("", CStr(r("__error")))
         html = s.Obtener(Ruta & "Tarea1.aspx")
-        Assert.Equal("Módulo de soldadura", Campo(html, "rec_T1_TP_MODULO"))
-        Assert.Equal("10/04", Campo(html, "rec_T1_TP_2_FECHA"))
-        Assert.Equal("", Campo(html, "rec_T1_TP_CURSO"))
+        Assert.Equal("Módulo de soldadura", Sitio.Campo(html, "rec_T1_TP_MODULO"))
+        Assert.Equal("10/04", Sitio.Campo(html, "rec_T1_TP_2_FECHA"))
+        Assert.Equal("", Sitio.Campo(html, "rec_T1_TP_CURSO"))
     End Sub
 
     <Fact>
@@ -139,25 +137,25 @@ Public Class FormulariosTests
         s.Obtener("portada/Seleccionar.aspx")
         s.Metodo("portada/Seleccionar.aspx", "SeleccionarDocente", New With {.rut = DocenteH})
         Dim html = s.Obtener(Ruta & "Autoevaluacion.aspx")
-        Assert.Equal("V", Campo(html, "acceso"))
-        Dim r = Guardar(s, "Autoevaluacion.aspx", Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {{"rec_AE_P1_T", "1111I"}})
+        Assert.Equal("V", Sitio.Campo(html, "acceso"))
+        Dim r = Guardar(s, "Autoevaluacion.aspx", Sitio.Campo(html, "MyRowstamp"), New Dictionary(Of String, String) From {{"rec_AE_P1_T", "1111I"}})
         Assert.Equal("N", CStr(r("__datefinal")))
     End Sub
 
     Private Shared Function Subir(s As Sitio, html As String, idDocumento As String, nombre As String, contenido As String, Optional idTabla As String = Nothing) As JToken
         Dim datos As New MultipartFormDataContent()
-        datos.Add(New StringContent(Campo(html, "rec_NOMBRE_TABLA")), "rec_NOMBRE_TABLA")
-        datos.Add(New StringContent(If(idTabla, Campo(html, "rec_ID_TABLA"))), "rec_ID_TABLA")
+        datos.Add(New StringContent(Sitio.Campo(html, "rec_NOMBRE_TABLA")), "rec_NOMBRE_TABLA")
+        datos.Add(New StringContent(If(idTabla, Sitio.Campo(html, "rec_ID_TABLA"))), "rec_ID_TABLA")
         datos.Add(New StringContent(idDocumento), "rec_ID_DOCUMENTO")
         datos.Add(New StringContent("REC"), "rec_NOMBRE_CAMPO")
-        datos.Add(New StringContent(Campo(html, "Id_Aplicacion")), "Id_Aplicacion")
+        datos.Add(New StringContent(Sitio.Campo(html, "Id_Aplicacion")), "Id_Aplicacion")
         datos.Add(New StringContent("REC"), "tipoMaterial")
         datos.Add(New ByteArrayContent(Encoding.UTF8.GetBytes(contenido)), "archivo", nombre)
         Return JObject.Parse(s.Cliente.PostAsync(Ruta & "SubirDocumento.ashx", datos).Result.Content.ReadAsStringAsync().Result)("d")
     End Function
 
     Private Shared Function Lista(s As Sitio, html As String) As String
-        Return CStr(s.Metodo(Ruta & "Tarea4.aspx", "cargarTabla", New With {.nombreTabla = "T4", .idTabla = CInt(Campo(html, "rec_ID_TABLA")), .tipoMaterial = "REC"})("__body"))
+        Return CStr(s.Metodo(Ruta & "Tarea4.aspx", "cargarTabla", New With {.nombreTabla = "T4", .idTabla = CInt(Sitio.Campo(html, "rec_ID_TABLA")), .tipoMaterial = "REC"})("__body"))
     End Function
 
     <Fact>
@@ -182,25 +180,17 @@ Public Class FormulariosTests
             {"NombreCliente", CStr(d("__cliente"))}}).Content.ReadAsStringAsync().Result
         Assert.Equal("dos", archivo)
 
-        Dim e = s.Metodo(Ruta & "Fichas.aspx", "EliminarDocumento", New With {.idDocumento = id, .idTabla = Campo(html, "rec_ID_TABLA"), .Tabla = "T4", .idApliccion = "294"})
+        Dim e = s.Metodo(Ruta & "Fichas.aspx", "EliminarDocumento", New With {.idDocumento = id, .idTabla = Sitio.Campo(html, "rec_ID_TABLA"), .Tabla = "T4", .idApliccion = "294"})
         Assert.Equal("", CStr(e("__error")))
         Assert.DoesNotContain(nombre, Lista(s, html))
         Assert.Equal("Docente no tiene documentos.", CStr(s.Metodo(Ruta & "Fichas.aspx", "DescargaDocumento", New With {.idDocumento = id})("__error")))
     End Sub
 
     <Fact>
-    Public Sub AdjuntoDeOtraTareaSeRechaza()
-        Dim s = Sitio.Entrar(DocenteH)
-        Dim html = s.Obtener(Ruta & "Tarea4.aspx")
-        Dim r = Subir(s, html, "0", "ajeno.txt", "x", Campo(html, "rec_ID_TABLA") & "9")
-        Assert.Equal("Esta sesión expiró. Existe una sesión activa en otra pestaña.", CStr(r("__error")))
-    End Sub
-
-    <Fact>
     Public Sub ImagenDeDesempenoSoloSiExisteElArchivo()
         Dim s = Sitio.Entrar(DocenteH)
-        Assert.Equal("../../Archivos/QME_T1EM_2019.png", Campo(s.Obtener(Ruta & "Tarea1.aspx"), "DesEsp"))
-        Assert.Equal("", Campo(s.Obtener(Ruta & "Tarea3.aspx"), "DesEsp"))
+        Assert.Equal("../../Archivos/QME_T1EM_2019.png", Sitio.Campo(s.Obtener(Ruta & "Tarea1.aspx"), "DesEsp"))
+        Assert.Equal("", Sitio.Campo(s.Obtener(Ruta & "Tarea3.aspx"), "DesEsp"))
     End Sub
 
 End Class

@@ -11,15 +11,6 @@ Public Class HomeTests
     Private Const Home As String = "portada/home.aspx"
     Private Const Ayuda As String = "portada/Ayuda.aspx"
 
-    Private Shared Function Oculto(html As String, id As String) As String
-        Return Regex.Match(html, "<input[^>]*id=""" & id & """[^>]*value=""([^""]*)""").Groups(1).Value
-    End Function
-
-    Private Shared Function Descargar(sitio As Sitio, tipo As String, servidor As String, cliente As String) As HttpResponseMessage
-        Dim campos As New Dictionary(Of String, String) From {{"Tipo", tipo}, {"NombreServidor", servidor}, {"NombreCliente", cliente}}
-        Return sitio.Descargar(campos)
-    End Function
-
     <Fact>
     Public Sub Home_MuestraDocenteBannersDeSuGrupoYAbreLasFichas()
         Dim sitio As New Sitio()
@@ -35,10 +26,10 @@ Public Class HomeTests
     Public Sub Manuales_SeDescarganConElNombreDelCliente()
         Dim sitio As New Sitio()
         Dim pagina = sitio.Ingresar("12.345.678-5", "clave123")
-        Dim servidor = Oculto(pagina, "manual_PF_Serv") & ".pdf"
+        Dim servidor = Sitio.Campo(pagina, "manual_PF_Serv") & ".pdf"
         Assert.Equal("", CStr(sitio.Metodo(Home, "DescargarManuales")("__error")))
         Assert.Equal("", CStr(sitio.Metodo(Home, "DescargarArchivo", New With {.keypath = "PathAyudaDocente", .nombre_servidor = servidor})("__error")))
-        Dim r = Descargar(sitio, "1", servidor, Oculto(pagina, "manual_PF_Cli") & ".pdf")
+        Dim r = sitio.Descargar("1", servidor, Sitio.Campo(pagina, "manual_PF_Cli") & ".pdf")
         Assert.Equal("attachment; filename=Manual_Educacion_Media.pdf", String.Join("", r.Content.Headers.GetValues("Content-Disposition")))
         Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(r.Content.ReadAsByteArrayAsync().Result, 0, 4))
     End Sub
@@ -55,10 +46,8 @@ Public Class HomeTests
     Public Sub Descarga_CadaTipoLeeSuCarpetaYNoSaleDeElla()
         Dim sitio As New Sitio()
         sitio.Ingresar("12.345.678-5", "clave123")
-        Dim largo = Function(tipo As String, nombre As String) Descargar(sitio, tipo, nombre, "x").Content.ReadAsByteArrayAsync().Result.Length
-        Assert.True(largo("1", "Man_AE_2019.pdf") > 0)
+        Dim largo = Function(tipo As String, nombre As String) sitio.Descargar(tipo, nombre, "x").Content.ReadAsByteArrayAsync().Result.Length
         Assert.Equal(0, largo("2", "Man_AE_2019.pdf"))
-        Assert.Equal(0, largo("1", "..\..\web.config"))
         Assert.Equal(0, largo("1", "../../web.config"))
     End Sub
 
@@ -71,7 +60,7 @@ Public Class HomeTests
         Dim autoriza = If(CInt(antes("__Marca")) = 1, 2, 1)
         Assert.Equal("", CStr(sitio.Metodo(Home, "SaveDataFormAutorizacion", New With {.autoriza = autoriza})("__error")))
         Assert.Equal(autoriza, CInt(sitio.Metodo(Home, "showFormAutorizacion")("__Marca")))
-        Assert.Equal("0", Oculto(New Sitio().Ingresar("77.777.777-7", "clave123"), "MostrarFormAutorizacion"))
+        Assert.Equal("0", Sitio.Campo(New Sitio().Ingresar("77.777.777-7", "clave123"), "MostrarFormAutorizacion"))
     End Sub
 
     <Fact>

@@ -80,6 +80,18 @@ Public Class Sitio
         Return Cliente.PostAsync("AplicacionesBosetToFileDownload.aspx", New FormUrlEncodedContent(campos)).Result
     End Function
 
+    Public Function Descargar(tipo As String, servidor As String, cliente As String) As HttpResponseMessage
+        Return Descargar(New Dictionary(Of String, String) From {{"Tipo", tipo}, {"NombreServidor", servidor}, {"NombreCliente", cliente}})
+    End Function
+
+    ''' <summary>Value of an input, or text of a textarea, with the given id in the page's HTML.</summary>
+    Public Shared Function Campo(html As String, id As String) As String
+        Dim area = Regex.Match(html, "<textarea[^>]*id=""" & id & """[^>]*>\r?\n?([^<]*)</textarea>")
+        If area.Success Then Return WebUtility.HtmlDecode(area.Groups(1).Value)
+        Dim entrada = Regex.Match(html, "<input[^>]*id=""" & id & """[^>]*>").Value
+        Return WebUtility.HtmlDecode(Regex.Match(entrada, "value=""([^""]*)""").Groups(1).Value)
+    End Function
+
     Public Shared ReadOnly BaseDatos As String = If(Environment.GetEnvironmentVariable("PD_DB"),
         "Data Source=127.0.0.1,14330;Initial Catalog=PlataformaDocente;User ID=plataforma;Password=Docente.2019;Encrypt=False")
 

@@ -213,9 +213,9 @@ Public Class Autoevaluacion
 
             ' Access is worked out again on every save instead of trusting the page-load result. A
             ' page opened before the closing date can still be posting after it.
-            If myBoSet.BOSession.Profile = 500 Then
+            If CType(System.Web.HttpContext.Current.Session("MySession"), BOSession).Profile = 500 Then
                 CType(System.Web.HttpContext.Current.Session("TipoAcceso"), Hashtable)("AE") = "E"
-            ElseIf myBoSet.BOSession.Profile = 501 Then
+            ElseIf CType(System.Web.HttpContext.Current.Session("MySession"), BOSession).Profile = 501 Then
                 CType(System.Web.HttpContext.Current.Session("TipoAcceso"), Hashtable)("AE") = "V"
             Else
                 '' ComentarioAntiguo: El directivo tiene acceso de consulta
@@ -312,7 +312,7 @@ Public Class Autoevaluacion
                                 Json = "{""d"":{""__error"":" & Utilities.Serialize("Esta sesión expiró. Existe una sesión activa en otra pestaña.", StringEscapeHandling.EscapeHtml) & "}}"
                             End If
                         Else
-                            cLog.WriteMessage("Save AE-" & myBoSet.GetString("ID_EVALUACION") & "- Esta sesión expiró. Existe una sesión activa en otra pestaña.")
+                            cLog.WriteMessage("Save AE-" & System.Web.HttpContext.Current.Session("IdEvaluacion") & "- Esta sesión expiró. Existe una sesión activa en otra pestaña.")
                             Json = "{""d"":{""__error"":" & Utilities.Serialize("Esta sesión expiró. Existe una sesión activa en otra pestaña.", StringEscapeHandling.EscapeHtml) & "}}"
                         End If
                     Case Else

@@ -645,6 +645,7 @@ Public Class AvanceAutoevaluacion
                     ' varPreguntas 3 to 6.
                     html &= "<td class='ResultadoDetalle' ><b>" & varRespuestas(4) & "</b></td>"
                     html &= "</tr>"
+                    html &= "<tr>"
                     ' Question 10 has no second lead-in, so its first lead-in spans all four
                     ' indicator rows. The other questions use two lead-ins that span two rows
                     ' each. Both branches leave a row open that the lines below close.

@@ -389,7 +389,7 @@ Public Class AvancePortafolio
 
             If myBosetT1.GetString("EXP_COD_NIVEL") = "EMTP" Then
                 html = html & "<tr>"
-                html = html & "<td class='ResultadoDetalle' style='width:50%'> <b> a. Curso y letra:</b> " & myBosetT1.GetString("T1_CURSO") & "</td>"
+                html = html & "<td class='ResultadoDetalle' style='width:50%'> <b> a. Curso y letra:</b> " & obj.TextToHtml(myBosetT1.GetString("T1_CURSO")) & "</td>"
 
                 html = html & "</tr>"
                 html = html & "</table>"

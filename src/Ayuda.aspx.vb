@@ -57,7 +57,7 @@ Public Class Ayuda
                     strHTML &= "<tr>"
                     strHTML &= "<td style='width:5px'></td>"
                     strHTML &= "<td class='pdAyudaAplic'>"
-                    strHTML &= "<a href='javascript:CargarAcordeon(" + myBoSet.GetString("ID_BANNER_APLIC") + "," + J.ToString + ");' >" & myBoSet.GetString("APLICACION") & "<a>"
+                    strHTML &= "<a href='javascript:CargarAcordeon(" + myBoSet.GetString("ID_BANNER_APLIC") + "," + J.ToString + ");' >" & myBoSet.GetString("APLICACION") & "</a>"
                     strHTML &= "</td>"
                     strHTML &= "</tr>"
                     AplicacionAct = myBoSet.GetString("APLICACION")

@@ -53,11 +53,11 @@ Partial Public Class DocentePrimeraVezP
         'CARGA LAS COMUNAS
 
         StrSql = "SELECT ID_COMUNA,NOMBRE FROM BO_COMUNA ORDER BY NOMBRE"
-        ' Comunas are loaded on every request, before CargarPantalla sets SelectedValue, so the
-        ' stored ID_COMUNA is already in the list.
+        ' Comunas are loaded on the first request, before CargarPantalla sets SelectedValue, so the
+        ' stored ID_COMUNA is already in the list; on a postback the view state brings them back.
         Sql_Reader = myBoSet.ExecuteReader(StrSql)
 
-        While Sql_Reader.Read()
+        While Not Page.IsPostBack AndAlso Sql_Reader.Read()
             Dim item As New ListItem
             item.Value = Sql_Reader(0)
             item.Text = Sql_Reader(1)

@@ -32,9 +32,9 @@ Public Class DocentePrimeraVez
         'cargael dropdowlist
         Sql_Reader = myBoSet.ExecuteReader(StrSql)
 
-        ' The communes are loaded on every request, postbacks included, and before CargarPantalla
-        ' so that its SelectedValue can find the commune.
-        While Sql_Reader.Read()
+        ' The communes are loaded on the first request, before CargarPantalla so that its
+        ' SelectedValue can find the commune; on a postback the view state brings them back.
+        While Not Page.IsPostBack AndAlso Sql_Reader.Read()
             Dim item_dd As New System.Web.UI.WebControls.ListItem
             item_dd.Value = Sql_Reader(0)
             item_dd.Text = Sql_Reader(1)

@@ -9,7 +9,7 @@ Partial Public Class Fichas
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not Page.IsPostBack Then
 
-            If Request("Ficha").Length = 2 Then
+            If Len(Request("Ficha")) = 2 Then
                 If Not Utilities.fnValidarIngreso(Request("Ficha")) Then
                     Response.Redirect("../../portada/home.aspx")
                 End If
@@ -129,6 +129,7 @@ Partial Public Class Fichas
                         Resultado = "{""d"":{""__error"":" & Utilities.Serialize(msgError, StringEscapeHandling.EscapeHtml) & ","
                         Resultado = Resultado & """__message"":""""}}"
                         boDocumento.RejectChanges()
+                        consultaEv.RollbackTransaction(True)
                         Return Resultado
                     End If
 
@@ -137,6 +138,7 @@ Partial Public Class Fichas
                         Resultado = "{""d"":{""__error"":" & Utilities.Serialize(msgError, StringEscapeHandling.EscapeHtml) & ","
                         Resultado = Resultado & """__message"":""""}}"
                         boDocumento.RejectChanges()
+                        consultaEv.RollbackTransaction(True)
                         Return Resultado
                     End If
 

@@ -134,6 +134,7 @@ Public Class HomeP
 
         Finally
             cmd = Nothing
+            If cn IsNot Nothing Then cn.Close()
             cn = Nothing
         End Try
 
@@ -202,6 +203,7 @@ Public Class HomeP
 
         Finally
             cmd = Nothing
+            If cn IsNot Nothing Then cn.Close()
             cn = Nothing
         End Try
 
@@ -296,6 +298,7 @@ Public Class HomeP
 
         Finally
             cmd = Nothing
+            If cn IsNot Nothing Then cn.Close()
             cn = Nothing
         End Try
 
@@ -363,7 +366,6 @@ Public Class HomeP
         Finally
 
             If oBoset IsNot Nothing Then
-                oBoset.Dispose()
                 oBoset = Nothing
             End If
 
@@ -449,6 +451,7 @@ Public Class HomeP
         Finally
 
             cmd = Nothing
+            If cn IsNot Nothing Then cn.Close()
             cn = Nothing
             drd = Nothing
 
@@ -645,7 +648,8 @@ Public Class HomeP
             ' The error response carries only d, with no aaData or totals.
             strReturn = String.Format("{{""d"":{{""__error"":{0}}}}}", Utilities.Serialize(ex.ToString,
                                                                                            Newtonsoft.Json.StringEscapeHandling.EscapeHtml))
-
+        Finally
+            If cn IsNot Nothing Then cn.Close()
         End Try
 
         Return strReturn
@@ -1244,13 +1248,14 @@ Public Class HomeP
             strSQL = strSQL & " FROM PD_ESTADO_AVANCE A "
             strSQL = strSQL & " WHERE A.ID_EVALUACION = " & idEvaluacion
 
-            oBoset.ExecuteNonQuery(strSQL)
+            If strError = "" Then oBoset.ExecuteNonQuery(strSQL)
 
             strReturn = "{""d"":{""__error"":" & Utilities.Serialize(strError, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
 
             strReturn = strReturn & """__NombreServidor"":" & Utilities.Serialize(strResultado, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & "}}"
 
         Catch ex As Exception
+            If wordDoc IsNot Nothing Then wordDoc.Dispose()
             strReturn = "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & "}}"
         End Try
 

@@ -89,6 +89,7 @@ Public Class Home
         Finally
 
             Cmd = Nothing
+            cn.Close()
             cn = Nothing
 
         End Try
@@ -148,6 +149,7 @@ Public Class Home
         Finally
 
             Cmd = Nothing
+            cn.Close()
             cn = Nothing
 
         End Try
@@ -223,6 +225,7 @@ Public Class Home
             results = "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, StringEscapeHandling.EscapeHtml) & "}}"
         Finally
             Cmd = Nothing
+            If Cn IsNot Nothing Then Cn.Close()
             Cn = Nothing
         End Try
 
@@ -294,7 +297,7 @@ Public Class Home
         Catch ex As Exception
             results = "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, StringEscapeHandling.EscapeHtml) & "}}"
         Finally
-            If Not bset Is Nothing Then bset.Dispose() : bset = Nothing
+            If Not bset Is Nothing Then bset = Nothing
         End Try
 
         Return results
@@ -369,6 +372,7 @@ Public Class Home
             retorno = "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, StringEscapeHandling.EscapeHtml) & "}}"
         Finally
             Cmd = Nothing
+            If Cn IsNot Nothing Then Cn.Close()
             Cn = Nothing
             Dr = Nothing
         End Try
@@ -1086,12 +1090,13 @@ Public Class Home
             sSql3 += " FROM PD_ESTADO_AVANCE A "
             sSql3 += " WHERE A.ID_EVALUACION = " & idEva
 
-            nbSet.ExecuteNonQuery(sSql3)
+            If error_generar_pdf = "" Then nbSet.ExecuteNonQuery(sSql3)
 
             stResponse = "{""d"":{""__error"":" & Utilities.Serialize(error_generar_pdf, StringEscapeHandling.EscapeHtml) & ","
             stResponse &= """__NombreServidor"":" & Utilities.Serialize(nombreArch, StringEscapeHandling.EscapeHtml) & "}}"
 
         Catch ex As Exception
+            If documento IsNot Nothing Then documento.Dispose()
             stResponse = "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, StringEscapeHandling.EscapeHtml) & "}}"
         End Try
 

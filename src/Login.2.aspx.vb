@@ -353,6 +353,7 @@ Public Class LoginP
         Finally
             'Limpia los objetos ADO
             sqlCmd = Nothing
+            sqlConn.Close()
             sqlConn = Nothing
 
         End Try
@@ -414,6 +415,7 @@ Public Class LoginP
                 'devolvemos error de usuario
                 myResp = "{""d"":{""__error"":" & Utilities.Serialize("El usuario ingresado no se encuentra registrado en la plataforma Docentemás o ha sido inhabilitado.<br /> Si no recuerda su usuario escriba a consultas@evaluacion.example.", StringEscapeHandling.EscapeHtml) & ","
                 myResp = myResp & """__message"":""""}}"
+                Exit Try
             End If
             loginSqlData.Close()
 
@@ -602,6 +604,7 @@ Public Class LoginP
             jsonResp = "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, StringEscapeHandling.EscapeHtml) & "}}"
         Finally
             myCmd = Nothing
+            If myConn IsNot Nothing Then myConn.Close()
             myConn = Nothing
         End Try
         Return jsonResp

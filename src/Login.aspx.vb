@@ -353,6 +353,7 @@ Partial Class Login
         Finally
 
             dtr = Nothing
+            conn.Close()
             conn = Nothing
 
         End Try
@@ -418,6 +419,7 @@ Partial Class Login
                     " Si no recuerda su usuario escriba a consultas@portal.example.", StringEscapeHandling.EscapeHtml) & "," & Chr(34) & "__message" & Chr(34)
 
                 json = json & ":" & Chr(34) & Chr(34) & "}" & "}"
+                Exit Try
             End If
 
             rstClave.Close()
@@ -643,6 +645,7 @@ Partial Class Login
             strRetorno = "{" & Chr(34) & "d" & Chr(34) & ":{" & Chr(34) & "__error" & Chr(34) & ":" & Serialize(ex.Message, StringEscapeHandling.EscapeHtml) & "}" & "}"
         Finally
             cmd = Nothing
+            If conn IsNot Nothing Then conn.Close()
             conn = Nothing
 
         End Try

@@ -167,7 +167,6 @@ Public Class Seleccionar
             Return rtn
         Finally
             If (myBoSet Is Nothing = False) Then
-                myBoSet.Dispose()
                 myBoSet = Nothing
             End If
         End Try

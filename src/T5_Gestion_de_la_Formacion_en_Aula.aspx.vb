@@ -181,6 +181,10 @@ Public Class Tarea5
                         If StrComp(Utilities.RowstampToString(myBoSet.GetObject("ROWSTAMP")), formVars.Form("MyRowstamp")) = 0 Then
                             If System.Configuration.ConfigurationManager.AppSettings("Modo") <> "Normal" Then
                                 m_opcionm3 = "S"
+                                myBoSet.SetString("T5_TC_GENERAL", utils.ReplaceCharEspeciales(formVars.Form("rec_T5_TC_GENERAL")))
+                                myBoSet.SetString("T5_TC_MOTIVACION", utils.ReplaceCharEspeciales(formVars.Form("rec_T5_TC_MOTIVACION")))
+                                myBoSet.SetString("T5_TC_EXPERIENCIA", utils.ReplaceCharEspeciales(formVars.Form("rec_T5_TC_EXPERIENCIA")))
+                                myBoSet.SetString("T5_TC_BALANCE", utils.ReplaceCharEspeciales(formVars.Form("rec_T5_TC_BALANCE")))
                             Else
                                 If formVars.Form("op_T5_M3_OPCION") = "Opcion1" Then
                                     m_opcionm3 = "S"
@@ -308,7 +312,7 @@ Public Class Tarea5
 
                 For i = 0 To myBoSet.RowCount - 1
                     htmlBody = htmlBody & "<tr class='ResultadoFilaNormal'>"
-                    htmlBody = htmlBody & "<td class='ResultadoDetalle'>" & myBoSet.GetString("NOMBRE_DOCUMENTO_REAL_FORMATEADO") & "</td>"
+                    htmlBody = htmlBody & "<td class='ResultadoDetalle'>" & HttpUtility.HtmlEncode(myBoSet.GetString("NOMBRE_DOCUMENTO_REAL_FORMATEADO")) & "</td>"
 
                     htmlBody = htmlBody & "<td class='ResultadoDetalle iconos' id='iconos'  align='center' style='width: 100px'>"
                     htmlBody = htmlBody & "<img alt='Ver' title='Ver' class='adjunto' id='imgBtn_View_" & i & "' src='../../Imagenes/Lookup.png' style='cursor:hand' onclick='javascript:descargar_documento(" & myBoSet.GetString("ID_DOCUMENTO") & ")' />"

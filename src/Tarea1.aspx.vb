@@ -388,7 +388,7 @@ Partial Class Tarea1
 
                 Case Else
 
-                    Solex.Base.Comun.cLog.WriteMessage("Save T1-" & boTmpSet.GetString("ID_EVALUACION") & "- Error de interfaz. Modo de registro no válido.")
+                    Solex.Base.Comun.cLog.WriteMessage("Save T1-" & HttpContext.Current.Session("IdEvaluacion") & "- Error de interfaz. Modo de registro no válido.")
                     objReturn = "{""d"":{""__error"":" & Solex.Base.Comun.Utilities.Serialize("Error de interfaz. Modo de registro no válido.") & "}}"
                     Exit Select
 
@@ -396,7 +396,7 @@ Partial Class Tarea1
 
         Catch ex As Exception
 
-            Solex.Base.Comun.cLog.WriteMessage("Save T1-" & boTmpSet.GetString("ID_EVALUACION") & "-" & ex.Message)
+            Solex.Base.Comun.cLog.WriteMessage("Save T1-" & HttpContext.Current.Session("IdEvaluacion") & "-" & ex.Message)
 
             ' Exceptions get the same deadlock mapping as failed saves. Any other message is
             ' returned to the browser as it stands.

@@ -197,7 +197,7 @@ Public Class Tarea2
                     If Not (myBoSet Is Nothing) Then
                         myBoSet.CurrentTable = NombreTabla
                         If StrComp(Utilities.RowstampToString(myBoSet.GetObject("ROWSTAMP")), formVars.Form("MyRowstamp")) = 0 Then
-                            myBoSet.SetInteger("ID_EVALUACION", CInt(formVars.Form("rec_ID_EVALUACION")))
+                            myBoSet.SetInteger("ID_EVALUACION", CInt(HttpContext.Current.Session("IdEvaluacion")))
                             myBoSet.SetBoolean("ES_DOCENTE", CType(HttpContext.Current.Session("es_docente"), Boolean))
                             If (CodigoNivel = "EMTP") Then
                                 If (formVars.Form("op_T2_TP_TIPO_EVALUACION") = "OpcionA") Then
@@ -233,7 +233,7 @@ Public Class Tarea2
 
                             If myBoSet.Save(1, True) Then
                                 Dim arrBoParameters(0) As BoParameter
-                                arrBoParameters(0) = New BoParameter("@ID_EVALUACION", 2, 32, formVars.Form("rec_ID_EVALUACION"))
+                                arrBoParameters(0) = New BoParameter("@ID_EVALUACION", 2, 32, HttpContext.Current.Session("IdEvaluacion"))
                                 myBoSet.ExecuteSp("PD_ACT_ESTADO_AVANCE_T2", arrBoParameters)
 
                                 CmdResult = "{""d"":{""__error"":"""","

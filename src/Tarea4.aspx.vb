@@ -241,7 +241,7 @@ Public Class Tarea4
                     jsonBody = "{""d"":{""__error"":" & Utilities.Serialize("Error de interfaz. Modo de registro no válido.", StringEscapeHandling.EscapeHtml) & "}}"
             End Select
         Catch ex As Exception
-            cLog.WriteMessage("Save T4-" & myBoSet.GetString("ID_EVALUACION") & "-" & ex.Message)
+            cLog.WriteMessage("Save T4-" & HttpContext.Current.Session.Item("IdEvaluacion") & "-" & ex.Message)
             If ex.Message.IndexOf("interbloqueo") > 0 Then
                 jsonBody = "{""d"":{""__error"":" & Utilities.Serialize("Ha Ocurrido un Error. Intente otra véz", StringEscapeHandling.EscapeHtml) & "}}"
             Else
@@ -294,7 +294,7 @@ Public Class Tarea4
 
                 For i As Integer = 0 To tablaDocumento.RowCount - 1
                     htmlTabla &= "<tr class='ResultadoFilaNormal'>"
-                    htmlTabla &= "<td class='ResultadoDetalle'>" & tablaDocumento.GetString("NOMBRE_DOCUMENTO_REAL_FORMATEADO") & "</td>"
+                    htmlTabla &= "<td class='ResultadoDetalle'>" & HttpUtility.HtmlEncode(tablaDocumento.GetString("NOMBRE_DOCUMENTO_REAL_FORMATEADO")) & "</td>"
                     htmlTabla &= "<td class='ResultadoDetalle' align='center' style='width: 100px;'>"
                     htmlTabla &= "<img alt='Ver' title='Ver' class='adjunto' id='imgBtn_View_" & i & "' src='../../Imagenes/Lookup.png' style='cursor:hand' onclick='javascript:descargar_documento(" & tablaDocumento.GetString("ID_DOCUMENTO") & ")' />"
                     If CType(System.Web.HttpContext.Current.Session.Item("TipoAcceso"), System.Collections.Hashtable)(nombreTabla) = "E" Then

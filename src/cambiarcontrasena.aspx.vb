@@ -17,7 +17,7 @@ Public Class cambiarcontrasena
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         aux.Value = Request.QueryString("aux")
-        ap.Value = Request.QueryString("ap").ToString.Replace("*", "+")
+        ap.Value = If(Request.QueryString("ap"), String.Empty).Replace("*", "+")
         localurl.Value = ConfigurationManager.AppSettings("urlSitio") & "inicio.aspx"
         If Not Me.Page.IsPostBack Then
             no_pass.Visible = False
@@ -57,6 +57,8 @@ Public Class cambiarcontrasena
                 no_pass.Visible = True
             End If
         Catch ex As Exception
+            new_pass.Visible = False
+            no_pass.Visible = True
             Return False
         Finally
             If cmd.Connection.State = ConnectionState.Open Then
@@ -160,8 +162,10 @@ Public Class cambiarcontrasena
             End If
 
         Catch ex As Exception
-            cmd.Transaction.Rollback()
+            If cmd.Transaction IsNot Nothing Then cmd.Transaction.Rollback()
             cmd.Connection.Close()
+            mensaje = "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, StringEscapeHandling.EscapeHtml) & ","
+            mensaje = mensaje & """__message"":""""}}"
             Return mensaje
         Finally
             If Not sqlDRCiclo Is Nothing Then
@@ -243,7 +247,7 @@ Public Class cambiarcontrasena
             cmd.Connection.Close()
 
         Catch ex As Exception
-            cmd.Transaction.Rollback()
+            If cmd.Transaction IsNot Nothing Then cmd.Transaction.Rollback()
             cmd.Connection.Close()
             Return False
         End Try

@@ -194,15 +194,15 @@ Public Class FichasP
                     prevParamm(0) = New BoParameter("@ID_EVALUACION", BoType.Integer, 32, IdEval)
                     boServer_Doc_Actividades.ExecuteSp("PD_ACT_ESTADO_AVANCE_" & sTabla, prevParamm)
 
-                    If System.IO.File.Exists(sPath & sNombreArchivoServidor) Then
-                        System.IO.File.Delete(sPath & sNombreArchivoServidor)
-                    End If
                     sSalida = "{""d"":{""__error"":"""","
                     sSalida += """__message"":""El archivo fue eliminado exitosamente.""}}"
 
-                    ' The commit comes after the database delete, the stored procedure and the
-                    ' file removal, so the file is already gone when the transaction closes.
+                    ' The commit comes after the database delete and the stored procedure; the
+                    ' file is removed only once the transaction is committed.
                     boServer_Doc_Actividades.CommitTransaction()
+                    If System.IO.File.Exists(sPath & sNombreArchivoServidor) Then
+                        System.IO.File.Delete(sPath & sNombreArchivoServidor)
+                    End If
                     ' The backup row is added and saved only after the commit, outside the
                     ' transaction. A failure here returns an error and discards only the backup
                     ' changes, while the document deletion stays committed.

@@ -78,7 +78,7 @@ Public Class CuentaTests
     End Sub
 
     <Theory>
-    <InlineData("98.765.432-1", "El Rut que usted ha ingresado no se encuentra inscrito en el proceso de elaboración del Portafolio 2019.")>
+    <InlineData("98.765.432-1", "El usuario ingresado no se encuentra registrado en la plataforma Docentemás o ha sido inhabilitado.<br /> Si no recuerda su usuario escriba a consultas@portal.example.")>
     <InlineData("22.222.222-2", "no es posible recuperar su contraseña ya que aún no se  ha validado su usuario.")>
     Public Sub RecuperarClave_SinInscripcionOSinValidar_LoDice(rut As String, mensaje As String)
         Dim web As New Sitio()
@@ -142,6 +142,8 @@ Public Class CuentaTests
             Dim r = web.Metodo(PrimeraVez, "SaveData", New With {formVars})
             Assert.Equal("", CStr(r("__error")))
             Assert.Contains("¡IMPORTANTE!", CStr(web.Metodo(PrimeraVez, "MsjeImportante")("__body")))
+            campos(campos.Length - 1) = ""
+            Assert.Equal("", CStr(web.Metodo(PrimeraVez, "SaveData", New With {formVars})("__error")))
             Dim despues = Sitio.Consulta("SELECT d.SEXO, d.ID_COMUNA, u.PRIMER_INGRESO, u.FECHA_VALIDACION FROM BO_USUARIO u, BO_DOCENTE d WHERE d.ID_USUARIO = u.ID_USUARIO AND u.LOGIN = '22222222'").Rows(0)
             Assert.Equal({"M", "9101", "False"}, {CStr(despues(0)), CStr(despues(1)), CStr(despues(2))})
             Assert.Equal(Date.Today, CDate(despues(3)).Date)

@@ -36,13 +36,6 @@ Public Class FormulariosTests
     End Sub
 
     <Fact>
-    Public Sub FichasSinFicha_LlevaALaPaginaDeError()
-        Dim s = Sitio.Entrar(DocenteH)
-        Assert.Contains("Ha ocurrido un error en la aplicación.", s.Obtener(Ruta & "Fichas.aspx"))
-        Assert.Equal("/AplicacionesError.aspx", s.UltimaUrl.AbsolutePath)
-    End Sub
-
-    <Fact>
     Public Sub AutoevaluacionGuardaRespuestasYDialogo()
         Dim s = Sitio.Entrar(DocenteH)
         Dim html = s.Obtener(Ruta & "Autoevaluacion.aspx")

@@ -23,6 +23,13 @@ Public Class HomeTests
     End Sub
 
     <Fact>
+    Public Sub PersonalSinDocenteElegido_LlevaALaPaginaDeError()
+        Dim s = Sitio.Entrar("9.999.999-3")
+        Assert.Contains("Ha ocurrido un error en la aplicación.", s.Obtener(Home))
+        Assert.Equal("/AplicacionesError.aspx", s.UltimaUrl.AbsolutePath)
+    End Sub
+
+    <Fact>
     Public Sub Manuales_SeDescarganConElNombreDelCliente()
         Dim sitio As New Sitio()
         Dim pagina = sitio.Ingresar("12.345.678-5", "clave123")

@@ -103,7 +103,7 @@ Partial Public Class AplicacionesBosetToFileDownload
     Private Shared Function EstaDentroDe(ByVal ruta As String, ByVal carpeta As String) As Boolean
         If String.IsNullOrEmpty(carpeta) Then Return False
         Dim separador As String = System.IO.Path.DirectorySeparatorChar.ToString()
-        Dim baseCompleta As String = System.IO.Path.GetFullPath(If(String.IsNullOrEmpty(carpeta), ".", carpeta))
+        Dim baseCompleta As String = System.IO.Path.GetFullPath(carpeta)
         If Not baseCompleta.EndsWith(separador) Then
             baseCompleta &= separador
         End If

@@ -144,7 +144,7 @@ Namespace Solex.Base.DataAccess
         End Sub
 
         ''' <summary>Adds the row to the current table and makes it the current row.</summary>
-        Public Function AddRowToDataset(ByVal row As DataRow, Optional ByVal artd As ARTD = 0, Optional ByVal x As Object = Nothing) As Boolean
+        Public Function AddRowToDataset(ByVal row As DataRow, Optional ByVal artd As ARTD = ARTD.Ninguna, Optional ByVal x As Object = Nothing) As Boolean
             Try
                 Tabla().Rows.Add(row)
                 cursor = Filas().IndexOf(row)
@@ -172,7 +172,7 @@ Namespace Solex.Base.DataAccess
         ''' row was saved by another session since it was read, it returns False with ErrorMessage set
         ''' and leaves the changes pending.
         ''' </summary>
-        Public Function Save(Optional ByVal mode As Integer = 1, Optional ByVal flag As Boolean = True, Optional ByVal ARTD As ARTD = 0) As Boolean
+        Public Function Save(Optional ByVal mode As Integer = 1, Optional ByVal flag As Boolean = True, Optional ByVal ARTD As ARTD = ARTD.Ninguna) As Boolean
             _ErrorMessage = ""
             Dim t = Tabla()
             Dim cambios = t.Rows.Cast(Of DataRow)().Where(Function(r) r.RowState <> DataRowState.Unchanged).ToList()
@@ -238,13 +238,13 @@ Namespace Solex.Base.DataAccess
         Public Sub ExecuteSp(ByVal name As String, ByVal params() As BoParameter)
             Dim lista As New List(Of SqlParameter)
             For Each p In params
-                Dim sp As New SqlParameter(p.Name, SqlDbType.Int)
+                Dim parametro As New SqlParameter(p.Name, SqlDbType.Int)
                 If p.Value Is Nothing OrElse IsDBNull(p.Value) OrElse p.Value.ToString() = "" Then
-                    sp.Value = DBNull.Value
+                    parametro.Value = DBNull.Value
                 Else
-                    sp.Value = CInt(p.Value)
+                    parametro.Value = CInt(p.Value)
                 End If
-                lista.Add(sp)
+                lista.Add(parametro)
             Next
             Dim cmd = BOSession.NewCommand(name)
             Try
@@ -405,11 +405,11 @@ Namespace Solex.Base.DataAccess
 
         ''' <summary>Reads the saved row again from the SELECT source, so identity, ROWSTAMP and EXP_ values are fresh.</summary>
         Private Sub Releer(ByVal r As DataRow)
-            Dim tmp As New DataTable()
-            Llenar(tmp, "SELECT * FROM " & origen & " WHERE " & campoId & " = @ID", New SqlParameter("@ID", r(campoId)))
-            If tmp.Rows.Count = 0 Then Return
+            Dim releida As New DataTable()
+            Llenar(releida, "SELECT * FROM " & origen & " WHERE " & campoId & " = @ID", New SqlParameter("@ID", r(campoId)))
+            If releida.Rows.Count = 0 Then Return
             For Each c As DataColumn In r.Table.Columns
-                If tmp.Columns.Contains(c.ColumnName) Then r(c) = tmp.Rows(0)(c.ColumnName)
+                If releida.Columns.Contains(c.ColumnName) Then r(c) = releida.Rows(0)(c.ColumnName)
             Next
         End Sub
 

@@ -84,7 +84,7 @@ Public Class Session
 
     Private Function Login(data As Byte()) As Boolean
         Dim p As New TdsParser(data)
-        Dim f = Function(offPos As Integer) As String
+        Dim readField = Function(offPos As Integer) As String
                     p.Pos = offPos
                     Dim off = p.U16()
                     Dim len = p.U16()
@@ -93,7 +93,7 @@ Public Class Session
                 End Function
         p.Pos = 8
         Dim packetSize = p.I32()
-        Dim user = f(40)
+        Dim user = readField(40)
         p.Pos = 44
         Dim pwOff = p.U16()
         Dim pwLen = p.U16()
@@ -103,7 +103,7 @@ Public Class Session
             pw(i) = CByte(((b And &HF) << 4) Or (b >> 4))
         Next
         Dim password = Encoding.Unicode.GetString(pw)
-        Dim database = f(68)
+        Dim database = readField(68)
         If packetSize >= 512 AndAlso packetSize <= 32767 Then _w.PacketSize = packetSize
 
         If user <> _settings.Login OrElse password <> _settings.Password Then
@@ -350,7 +350,7 @@ Public Class Session
         _w.Error(number, 1, 16, msg)
     End Sub
 
-    Private Function IsInsertOf(s As TSqlStatement) As String
+    Private Function InsertTableOf(s As TSqlStatement) As String
         Dim ins = TryCast(s, InsertStatement)
         If ins Is Nothing Then Return Nothing
         Dim t = TryCast(ins.InsertSpecification.Target, NamedTableReference)
@@ -389,7 +389,7 @@ Public Class Session
                 If TypeOf s Is DeleteStatement Then cmd = &HC4
                 If TypeOf s Is UpdateStatement Then cmd = &HC5
                 RunSql(sql, r.Params, vars, cmd)
-                Dim insTable = IsInsertOf(s)
+                Dim insTable = InsertTableOf(s)
                 If insTable IsNot Nothing AndAlso insTable = _identityInsert Then SyncIdentity(insTable)
         End Select
     End Sub
@@ -446,10 +446,10 @@ Public Class Session
         Return p
     End Function
 
-    ''' <summary>Runs one PostgreSQL statement and sends its result set or row count. Inside a transaction a
-    ''' savepoint keeps the transaction usable after an error, as SQL Server does.</summary>
     Private _lastSql As String
 
+    ''' <summary>Runs one PostgreSQL statement and sends its result set or row count. Inside a transaction a
+    ''' savepoint keeps the transaction usable after an error, as SQL Server does.</summary>
     Private Sub RunSql(sql As String, names As List(Of String), vars As Dictionary(Of String, Object), curCmd As UShort)
         _lastSql = sql
         If _inTran Then PgExec("SAVEPOINT tsql_stmt")

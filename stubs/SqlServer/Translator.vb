@@ -246,9 +246,9 @@ Public Class Renderer
             Case TypeOf f Is CreateTableStatement
                 Return RewriteCreateTable(DirectCast(f, CreateTableStatement))
         End Select
-        Dim sb2 As New StringBuilder()
-        RenderRange(sb2, f.FirstTokenIndex, f.LastTokenIndex)
-        Return sb2.ToString()
+        Dim sb As New StringBuilder()
+        RenderRange(sb, f.FirstTokenIndex, f.LastTokenIndex)
+        Return sb.ToString()
     End Function
 
     ''' <summary>CONVERT(datetime, x, 103) reads x as dd/mm/yyyy; without a style it is a CAST.</summary>

@@ -7,7 +7,7 @@ Imports System.Text.RegularExpressions
 Imports Newtonsoft.Json.Linq
 Imports Xunit
 
-' Issue 6: Fichas, the self-assessment and the tasks T1 to T5 with their attachments, as a teacher uses
+' Fichas, the self-assessment and the tasks T1 to T5 with their attachments, as a teacher uses
 ' them. Saves use teacher H (77.777.777-7) and the EMTP teacher B (11.111.111-1).
 Public Class FormulariosTests
 

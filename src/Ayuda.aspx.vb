@@ -17,8 +17,8 @@ Public Class Ayuda
             myBoSession = CType(Session("MySession"), BOSession)
             ' The BOSET is built once per session under this key and reused by later loads and by
             ' CargarAcordeon.
-            If CType(Session(Aplicacion_Id & "_Boset"), BOSET) Is Nothing Then
-                Session(Aplicacion_Id & "_Boset") = CType(Session("MySession"), BOSession).GetBoset(CType(Aplicacion_Id, Integer), True)
+            If Session(Aplicacion_Id & "_Boset") Is Nothing Then
+                Session(Aplicacion_Id & "_Boset") = CType(Session("MySession"), BOSession).GetBoset(Aplicacion_Id, True)
                 CType(Session(Aplicacion_Id & "_Boset"), BOSET).ApplyFilter = False
                 CType(Session(Aplicacion_Id & "_Boset"), BOSET).ApplyTop = False
             End If
@@ -77,20 +77,20 @@ Public Class Ayuda
         '_____________________________________________________________________________________________
         Dim intAplicacion_Id As Integer = 299
         Dim dep As String = String.Empty
-        Dim codNivel As String = String.Empty
+        Dim codDependencia As String = String.Empty
         Dim codInst As String = ""
         Dim result As String = String.Empty
         Try
             ' A non-numeric id throws here, before it reaches the row filter, and the message is
             ' returned in __error.
-            Dim Role_Id As Integer = CInt(idBanner)
+            Dim idBannerNumerico As Integer = CInt(idBanner)
             dep = CStr(HttpContext.Current.Session("Dependencia"))
             ' PS and AD share the PSAD templates. Any other value, including a missing session
             ' value, falls to MUN.
             If dep = "PS" Or dep = "AD" Then
-                codNivel = "PSAD"
+                codDependencia = "PSAD"
             Else
-                codNivel = "MUN"
+                codDependencia = "MUN"
             End If
 
             Dim myBoSet As BOSET = CType(HttpContext.Current.Session(intAplicacion_Id & "_Boset"), BOSET)
@@ -100,14 +100,14 @@ Public Class Ayuda
             Dim dtBanner As DataTable = myBoSet.Tables("FO_BANNER_MENU_VIEW")
             ' Rows with an empty DEPENDENCIA apply to every school group, and the others only to
             ' the group worked out above.
-            Dim drvBanner As DataRow() = dtBanner.Select("ID_BANNER_APLIC = " & idBanner.ToString & " AND DEPENDENCIA in ('','" & codNivel & "')")
+            Dim drvBanner As DataRow() = dtBanner.Select("ID_BANNER_APLIC = " & idBanner.ToString & " AND DEPENDENCIA in ('','" & codDependencia & "')")
 
             codInst = CStr(HttpContext.Current.Session("CodNivel"))
             strHTML = "<div id='divDetalleAyuda'>"
             For Each drw As DataRow In drvBanner
                 strHTML &= "<h3>" & drw("TITULO") & "</h3>"
                 strHTML &= "<div>"
-                If codNivel = "MUN" Then
+                If codDependencia = "MUN" Then
                     If drw("TITULO") = "Borrador Word" Then
                         If drw("DETALLE").ToString.Contains("@borrador_word") Then
                             If codInst = "EMTP" Then
@@ -148,12 +148,12 @@ Public Class Ayuda
             strHTML &= "</div>"
 
             ' The client gets an empty __error on success and the page HTML in __PregFrecuente.
-            result = "{""d"":{""__error"":" + Utilities.Serialize(CObj(""), StringEscapeHandling.EscapeHtml) + ","
-            result = result + """__PregFrecuente"":" + Utilities.Serialize(CObj(strHTML), StringEscapeHandling.EscapeHtml) + "}}"
+            result = "{""d"":{""__error"":" + Utilities.Serialize("", StringEscapeHandling.EscapeHtml) + ","
+            result = result + """__PregFrecuente"":" + Utilities.Serialize(strHTML, StringEscapeHandling.EscapeHtml) + "}}"
 
         Catch ex As Exception
             ' On failure only __error is sent, with no __PregFrecuente.
-            result = "{""d"":{""__error"":" + Utilities.Serialize(CObj(ex.Message), StringEscapeHandling.EscapeHtml) + "}}"
+            result = "{""d"":{""__error"":" + Utilities.Serialize(ex.Message, StringEscapeHandling.EscapeHtml) + "}}"
         End Try
         Return result
     End Function

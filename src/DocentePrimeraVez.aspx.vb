@@ -73,7 +73,7 @@ Public Class DocentePrimeraVez
             Me.nombre.Value = myBoSet.GetString("NOMBRES") & " " & myBoSet.GetString("APELLIDO_PATERNO") & " " & myBoSet.GetString("APELLIDO_MATERNO")
             ' Group separators follow the current culture, with at least two digits; for example
             ' 12345678 gives "12,345,678" and 5 gives "05".
-            Me.rut.Value = Format(CInt(myBoSet.GetInteger("RUT")), "##,##00").ToString()
+            Me.rut.Value = Format(myBoSet.GetInteger("RUT"), "##,##00")
             Me.dv.Value = myBoSet.GetString("DV")
             Me.nivel.Value = Session("Subsector") + " - " + Session("Nivel")
             Me.NomEstablecimiento.Value = myBoSet.ExecuteScalar("select NOMBRE from BO_ESTABLECIMIENTO where ID_ESTABLECIMIENTO = " & CLng(Session("Id_Establecimiento")))
@@ -141,7 +141,7 @@ Public Class DocentePrimeraVez
         Dim NuevoPass As String
         Dim Salt As String
 
-        primer_Ingreso = CType(oContext.Session("Primer_Ingreso"), String)
+        primer_Ingreso = oContext.Session("Primer_Ingreso")
 
         ' If neither radio button is sent, an empty SEXO is saved.
         If Solex.Base.Comun.NameValueExtensionMethods.Form(formVars, "sexo") = "rdbHombre" Then
@@ -224,8 +224,7 @@ Public Class DocentePrimeraVez
                     & Chr(34) & ":""""," & Chr(34) & "__rowindex" & Chr(34) & ":""" _
                     & docenteBoset.CurrRow & ""","
 
-                Dim timestamp As Object = docenteBoset.GetObject("ROWSTAMP")
-                base64Rowstamp = Solex.Base.Comun.Utilities.RowstampToString(CType(timestamp, Array))
+                base64Rowstamp = Solex.Base.Comun.Utilities.RowstampToString(CType(docenteBoset.GetObject("ROWSTAMP"), Array))
 
                 strJSON = strJSON & """ROWSTAMP" & """:""" _
                 & base64Rowstamp & """}}"
@@ -255,7 +254,7 @@ Public Class DocentePrimeraVez
 
 
         Try
-            dependencia = CType(System.Web.HttpContext.Current.Session("Dependencia"), String)
+            dependencia = System.Web.HttpContext.Current.Session("Dependencia")
 
             Mensaje = Mensaje & "<table align='center' style='width: 810px; height: 350px;' cellspacing='4'>"
             Mensaje = Mensaje & " <tr style='border-radius: 60px; background-color: #B9CDE5; height: 350px;'>"

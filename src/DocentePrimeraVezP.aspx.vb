@@ -110,10 +110,10 @@ Partial Public Class DocentePrimeraVezP
             Orden = String.Empty
             Mensaje = String.Empty
 
-            nombre.Value = CStr(myBoSet.GetString("NOMBRES") & " " & myBoSet.GetString("APELLIDO_PATERNO") & " " & myBoSet.GetString("APELLIDO_MATERNO"))
+            nombre.Value = myBoSet.GetString("NOMBRES") & " " & myBoSet.GetString("APELLIDO_PATERNO") & " " & myBoSet.GetString("APELLIDO_MATERNO")
             ' The two zeros force at least two digits, e.g. 5 gives "05". The group separator
             ' follows the current culture, e.g. 12345678 gives "12.345.678" under es-CL.
-            rut.Value = Format(myBoSet.GetInteger("RUT"), "##,##00").ToString
+            rut.Value = Format(myBoSet.GetInteger("RUT"), "##,##00")
             dv.Value = myBoSet.GetString("DV")
 
             ' EP and PC show only the level; every other code shows "Subsector - Nivel".
@@ -281,10 +281,9 @@ Partial Public Class DocentePrimeraVezP
 
                 Respuesta = "{""d"":{""__error"":""""," 'No Error
 
-                Respuesta += """__rowindex"":""" & CStr(myBoSet.CurrRow) & ""","
+                Respuesta += """__rowindex"":""" & myBoSet.CurrRow & ""","
 
-                Dim row As String = Utilities.RowstampToString(myBoSet.GetObject("ROWSTAMP"))
-                Respuesta += """ROWSTAMP"":""" & row & """}}"
+                Respuesta += """ROWSTAMP"":""" & Utilities.RowstampToString(myBoSet.GetObject("ROWSTAMP")) & """}}"
 
             Else
                 Respuesta = "{""d"":{""__error"":" & Utilities.Serialize(myBoSet.ErrorMessage, StringEscapeHandling.EscapeHtml) & "}}"

@@ -26,12 +26,12 @@ Partial Class Login
     Dim usuario As BOSET
     '
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim T1 As Type = GetType(Inicio)
-        Dim expectedName As New AssemblyName(Assembly.GetAssembly(T1).FullName)
+        Dim tipoInicio As Type = GetType(Inicio)
+        Dim asmName As New AssemblyName(Assembly.GetAssembly(tipoInicio).FullName)
 
 
         If Not Page.IsPostBack Then
-            loginVersion.InnerText = "Versión de ensamblado: " & expectedName.Version.ToString()
+            loginVersion.InnerText = "Versión de ensamblado: " & asmName.Version.ToString()
             cargar_periodo_actual()
             cargar_banner()
         End If
@@ -44,14 +44,14 @@ Partial Class Login
 
                 Exit Sub
             End If
-            Dim replaced As String
-            replaced = Replace(loginUser.Value, ".", "")
+            Dim rutSinPuntos As String
+            rutSinPuntos = Replace(loginUser.Value, ".", "")
 
-            Dim output = Replace(replaced, "-", "")
+            Dim rutSinGuion = Replace(rutSinPuntos, "-", "")
             Dim myRut As String
-            myRut = output.Remove(output.Length - 1)
+            myRut = rutSinGuion.Remove(rutSinGuion.Length - 1)
             Dim myUser As String
-            myUser = myRut.ToString()
+            myUser = myRut
             Dim sentenciaVal As String = ""
             '
             If Session("MySession") Is Nothing Then
@@ -66,9 +66,9 @@ Partial Class Login
 
             BOSession.Hostname = Application("hostname")
             myBoSession.LoginPasswordTable = "BO_Usuario"
-            myBoSession.Login = myRut.ToString()
+            myBoSession.Login = myRut
             myBoSession.Password = loginPassword.Value
-            If Len(Trim(myRut.ToString)) > 0 And Len(Trim(loginPassword.Value)) Then
+            If Len(Trim(myRut)) > 0 And Len(Trim(loginPassword.Value)) Then
                 If myBoSession.Connect() Then
                     Dim timeout As New TimeSpan(0, 0, HttpContext.Current.Session.Timeout, 0, 0)
                     HttpContext.Current.Cache.Add(myUser, myUser, Nothing, Cache.NoAbsoluteExpiration, timeout, Caching.CacheItemPriority.NotRemovable, Nothing)
@@ -87,14 +87,14 @@ Partial Class Login
 
 
                     If (ConfigurationManager.AppSettings.Item("log_conexion") = "S") Then
-                        sentenciaVal = "INSERT INTO LOG_CONEXION (ID_USUARIO,ID_SESSION,FECHA_INICIO) VALUES (" & CType(myBoSession.UserID, String) & ",'" & Session.SessionID & "', getdate())"
+                        sentenciaVal = "INSERT INTO LOG_CONEXION (ID_USUARIO,ID_SESSION,FECHA_INICIO) VALUES (" & myBoSession.UserID & ",'" & Session.SessionID & "', getdate())"
                         CType(Session("Boset_aux"), BOSET).ExecuteNonQuery(sentenciaVal)
                     End If
 
                     usuario = myBoSession.GetBoset(53, True)
                     usuario.Reset()
                     usuario.PageSize = 1
-                    usuario.SearchFilter = "ID_USUARIO = '" & CType(myBoSession.UserID, String) & "' "
+                    usuario.SearchFilter = "ID_USUARIO = '" & myBoSession.UserID & "' "
                     usuario.ApplyFilter = False
                     usuario.FillBoset(4)
                     Session("ID_Usuario") = usuario.GetInteger("ID_USUARIO")
@@ -311,7 +311,7 @@ Partial Class Login
         Dim conn As New SqlConnection(ConfigurationManager.AppSettings("Hostname"))
         Dim query As String
         Dim msgBanner, msgBanner2 As String
-        Dim dtr As SqlCommand
+        Dim cmd As SqlCommand
         msgBanner = String.Empty
         msgBanner2 = String.Empty
 
@@ -319,20 +319,18 @@ Partial Class Login
 
         Try
             query = "SELECT CONTENIDO FROM FO_BANNER WHERE ID_PERFIL = 8 AND ACTIVO = 1 AND SEQ = 1"
-            Dim cmd As SqlCommand = New SqlCommand(query, conn)
+            cmd = New SqlCommand(query, conn)
             cmd.CommandType = Data.CommandType.Text
-            dtr = cmd
             conn.Open()
-            msgBanner = dtr.ExecuteScalar
+            msgBanner = cmd.ExecuteScalar
             conn.Close()
 
 
             query = "SELECT CONTENIDO FROM FO_BANNER WHERE ID_PERFIL = 8 AND ACTIVO = 1 AND SEQ = 4"
             cmd = New SqlCommand(query, conn)
             cmd.CommandType = Data.CommandType.Text
-            dtr = cmd
             conn.Open()
-            msgBanner2 = dtr.ExecuteScalar
+            msgBanner2 = cmd.ExecuteScalar
             conn.Close()
 
 
@@ -352,7 +350,7 @@ Partial Class Login
 
         Finally
 
-            dtr = Nothing
+            cmd = Nothing
             conn.Close()
             conn = Nothing
 
@@ -389,11 +387,11 @@ Partial Class Login
         conn.Open()
 
         Try
-            Dim replaced As String
-            replaced = Replace(user.ToString, ".", "")
+            Dim rutSinPuntos As String
+            rutSinPuntos = Replace(user.ToString, ".", "")
 
-            Dim output = Replace(replaced, "-", "")
-            user = output.Remove(output.Length - 1)
+            Dim rutSinGuion = Replace(rutSinPuntos, "-", "")
+            user = rutSinGuion.Remove(rutSinGuion.Length - 1)
 
             script_select = "SELECT ID_USUARIO,LOGIN,PASSWORD,EMAIL,NOMBRES + ' ' + APELLIDOS AS NOMBRE, " & _
                 "FECHA_ULT_RESET = isnull(FECHA_ULT_RESET,getdate() -1), FECHA_ACTUAL = GETDATE() FROM BO_USUARIO"

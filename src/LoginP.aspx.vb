@@ -35,8 +35,8 @@ Public Class LoginP
     Private usuario As BOSET
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim data As Type = GetType(Inicio)
-        Dim asmName As New AssemblyName(Assembly.GetAssembly(data).FullName)
+        Dim tipoInicio As Type = GetType(Inicio)
+        Dim asmName As New AssemblyName(Assembly.GetAssembly(tipoInicio).FullName)
         If Not (Page.IsPostBack) Then
             loginVersion.InnerText = "Versión de ensamblado: " & asmName.Version.ToString()
             cargar_periodo_actual()
@@ -58,10 +58,10 @@ Public Class LoginP
             rutToParse = Replace(rutToParse, "-", "")
             Dim cad As String = rutToParse.Remove(rutToParse.Length - 1)
 
-            Dim rut As String = cad.ToString()
+            Dim rut As String = cad
             Dim strSqlAux As String = ""
 
-            If CType(Session.Item("MySession"), BOSession) Is Nothing Then myBoSession = New BOSession _
+            If Session.Item("MySession") Is Nothing Then myBoSession = New BOSession _
             Else myBoSession = CType(Session.Item("MySession"), BOSession) : myBoSession.ResetBoSession()
 
             Session.Clear()
@@ -70,15 +70,15 @@ Public Class LoginP
 
             BOSession.Hostname = Application("hostname")
             myBoSession.LoginPasswordTable = "BO_Usuario"
-            myBoSession.Login = cad.ToString()
+            myBoSession.Login = cad
             myBoSession.Password = loginPassword.Value
 
-            If Len(Trim(cad.ToString())) > 0 And
+            If Len(Trim(cad)) > 0 And
                Len(Trim(loginPassword.Value)) Then
 
                 If myBoSession.Connect() Then
-                    Dim tempresultimeSpan As New TimeSpan(0, 0, HttpContext.Current.Session.Timeout, 0, 0)
-                    HttpContext.Current.Cache.Insert(rut, rut, Nothing, DateTime.MaxValue, tempresultimeSpan, Caching.CacheItemPriority.NotRemovable, Nothing)
+                    Dim timeout As New TimeSpan(0, 0, HttpContext.Current.Session.Timeout, 0, 0)
+                    HttpContext.Current.Cache.Insert(rut, rut, Nothing, DateTime.MaxValue, timeout, Caching.CacheItemPriority.NotRemovable, Nothing)
                     Session("user") = rut
                     'inserta el BOSession al inicio del inicio de session
                     Session.Add("MySession", myBoSession)
@@ -366,7 +366,7 @@ Public Class LoginP
         Dim myResp As String = String.Empty
         Dim strSqlAux As String = String.Empty
         Dim email As String = String.Empty
-        Dim auxPass As String = String.Empty
+        Dim idUsuario As String = String.Empty
         Dim nombres As String = String.Empty
         Dim loginSqlData As SqlDataReader
         Dim asunto As String = String.Empty
@@ -404,7 +404,7 @@ Public Class LoginP
 
             If loginSqlData.Read() Then
                 'rescatamos los campos
-                auxPass = loginSqlData("ID_USUARIO").ToString()
+                idUsuario = loginSqlData("ID_USUARIO").ToString()
                 pass = loginSqlData("PASSWORD").ToString()
                 email = loginSqlData("EMAIL").ToString()
                 nombres = loginSqlData("NOMBRE").ToString()

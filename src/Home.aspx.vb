@@ -402,7 +402,7 @@ Public Class Home
         Dim bOnlySelectedIds As Boolean = NameValueExtensionMethods.Form(gridParams, "bOnlySelectedIds")
         Dim stPreFilter As String = NameValueExtensionMethods.Form(gridParams, "stPreFilter")
         Const stTableName As String = "PD_ESTADO_AVANCE"
-        Dim sSql As String = String.Empty
+        Dim stJson As String = String.Empty
         Dim stResponse As String
 
 
@@ -427,8 +427,8 @@ Public Class Home
             End If
 
             Dim IdEva As Integer = HttpContext.Current.Session("IdEvaluacion")
-            Dim bset As Solex.Base.DataAccess.BOSession
-            bset = CType(HttpContext.Current.Session("MySession"), Solex.Base.DataAccess.BOSession)
+            Dim myBoSession As Solex.Base.DataAccess.BOSession
+            myBoSession = CType(HttpContext.Current.Session("MySession"), Solex.Base.DataAccess.BOSession)
             nbSet = CType(HttpContext.Current.Session(iBosId.ToString & "_Boset"), Solex.Base.DataAccess.BOSET)
 
             'PONER EN ESTADO 2 
@@ -457,11 +457,11 @@ Public Class Home
             End If
 
             ' Se genera el Json para que pueda ser transmitido al cliente
-            sSql = "{"
-            sSql &= String.Format("""sEcho"": {0},", NameValueExtensionMethods.Form(gridParams, "sEcho"))
-            sSql &= String.Format("""iTotalRecords"": {0},", Dt.Rows.Count)
-            sSql &= String.Format("""iTotalDisplayRecords"": {0},", Dt.Rows.Count)
-            sSql &= """aaData"": ["
+            stJson = "{"
+            stJson &= String.Format("""sEcho"": {0},", NameValueExtensionMethods.Form(gridParams, "sEcho"))
+            stJson &= String.Format("""iTotalRecords"": {0},", Dt.Rows.Count)
+            stJson &= String.Format("""iTotalDisplayRecords"": {0},", Dt.Rows.Count)
+            stJson &= """aaData"": ["
             Dim aLISTA_CAMPOS_SELECT() As String = LISTA_CAMPOS_SELECT.Split(",")
             Dim aLISTA_CAMPOS_FORMATOS() As String = LISTA_CAMPOS_FORMATOS.Split(",")
             Dim aLISTA_CAMPOS_LARGOS() As String = LISTA_CAMPOS_LARGOS.Split(",")
@@ -472,8 +472,8 @@ Public Class Home
 
             For Each dr In Dt.Rows
 
-                If bPrimero Then sSql &= ","
-                sSql &= "["
+                If bPrimero Then stJson &= ","
+                stJson &= "["
                 For iCounter As Integer = 1 To aLISTA_CAMPOS_SELECT.Length
                     Dim iIndex As Integer = iCounter - 1
 
@@ -522,20 +522,20 @@ Public Class Home
                         stCampoValor = String.Format("<label style='text-align:{0}'>{1}</label>", aLISTA_CAMPOS_ALINEACION(iCounter - 1), stCampoValor)
                     End If
                     stCampoValor = Utilities.Serialize(stCampoValor, StringEscapeHandling.EscapeHtml)
-                    sSql &= stCampoValor
-                    If iCounter < aLISTA_CAMPOS_SELECT.Length Then sSql &= ","
+                    stJson &= stCampoValor
+                    If iCounter < aLISTA_CAMPOS_SELECT.Length Then stJson &= ","
                 Next
-                sSql &= "]"
+                stJson &= "]"
                 bPrimero = True
                 iCount += 1
 
             Next
-            sSql &= "],"
+            stJson &= "],"
 
-            sSql &= """d"":{""__error"":""""}"
-            sSql &= "}"
+            stJson &= """d"":{""__error"":""""}"
+            stJson &= "}"
 
-            stResponse = sSql
+            stResponse = stJson
 
         Catch ex As Exception
             stResponse = String.Format("{{""d"":{{""__error"":{0}}}}}", Utilities.Serialize(ex.ToString, StringEscapeHandling.EscapeHtml))
@@ -691,7 +691,7 @@ Public Class Home
 
             Dim ID_EVALUACION1 As Integer = System.Web.HttpContext.Current.Session("IdEvaluacion")
 
-            Dim bset As BOSession = CType(System.Web.HttpContext.Current.Session("MySession"), BOSession)
+            Dim myBoSession As BOSession = CType(System.Web.HttpContext.Current.Session("MySession"), BOSession)
             Dim nbSet As BOSET = CType(System.Web.HttpContext.Current.Session(iBosId.ToString & "_Boset"), BOSET)
 
             DatosDocente1(html)
@@ -962,7 +962,7 @@ Public Class Home
         Dim idEva As Integer
         Dim nombreArch As String = String.Empty
         Dim nbSet As BOSET
-        Dim bset As BOSession
+        Dim myBoSession As BOSession
         Dim dt As DataTable = CType(System.Web.HttpContext.Current.Session("grilla"), DataTable)
 
         'TOMO VARIABLES DE SESSION NECESARIAS.
@@ -994,7 +994,7 @@ Public Class Home
 
             idEva = System.Web.HttpContext.Current.Session("IdEvaluacion")
 
-            bset = CType(HttpContext.Current.Session("MySession"), BOSession)
+            myBoSession = CType(HttpContext.Current.Session("MySession"), BOSession)
             nbSet = CType(HttpContext.Current.Session(iBosId.ToString & "_Boset"), BOSET)
 
             Dim cantidad_filas As Integer = dt.Rows.Count
@@ -1027,7 +1027,7 @@ Public Class Home
 
 
             'DEFINO LA TABLA QUE ME BASARÁ PARA AGREGAR LAS FILAS SEGÚN LO QUE CONTENGA EL DATATABLE
-            bloque = CloneBody.Descendants(Of SdtBlock)().SingleOrDefault(Function(r) CType(r.SdtProperties.GetFirstChild(Of Tag)(), DocumentFormat.OpenXml.Wordprocessing.Tag).Val = "listaDocentes")
+            bloque = CloneBody.Descendants(Of SdtBlock)().SingleOrDefault(Function(r) r.SdtProperties.GetFirstChild(Of Tag)().Val = "listaDocentes")
             Tablamodelo = bloque.Descendants(Of Table)().Single()
 
 
@@ -1107,30 +1107,30 @@ Public Class Home
     Public Shared Function msjeAtencion() As String
 
         Dim str As String = String.Empty
-        Dim str1 As String = String.Empty
+        Dim html As String = String.Empty
         Dim strDependecia As String = String.Empty
         Try
             strDependecia = HttpContext.Current.Session("Dependencia")
 
-            str1 = str1 & "<table style='width: 100%' cellpadding='0' cellspacing='0' border='0'>"
-            str1 = str1 & " <tr>"
-            str1 = str1 & " <td align='center' class='pdTituloBv'>¡Atención!</td>"
-            str1 = str1 & " </tr>"
-            str1 = str1 & " <tr>"
-            str1 = str1 & " <td>"
+            html = html & "<table style='width: 100%' cellpadding='0' cellspacing='0' border='0'>"
+            html = html & " <tr>"
+            html = html & " <td align='center' class='pdTituloBv'>¡Atención!</td>"
+            html = html & " </tr>"
+            html = html & " <tr>"
+            html = html & " <td>"
             If strDependecia = "PS" Or strDependecia = "AD" Then
-                str1 = str1 & " <p style='text-align: center'>De acuerdo a nuestros registros el Sostenedor o Encargado modificó el Nivel y/o Asignatura y/o establecimiento <b>en el que se evaluará</b>.</p>"
+                html = html & " <p style='text-align: center'>De acuerdo a nuestros registros el Sostenedor o Encargado modificó el Nivel y/o Asignatura y/o establecimiento <b>en el que se evaluará</b>.</p>"
             Else
-                str1 = str1 & " <p style='text-align: center'>De acuerdo a nuestros registros el coordinador comunal o territorial modificó el Nivel y/o Asignatura y/o establecimiento <b>en el que se evaluará</b>.</p>"
+                html = html & " <p style='text-align: center'>De acuerdo a nuestros registros el coordinador comunal o territorial modificó el Nivel y/o Asignatura y/o establecimiento <b>en el que se evaluará</b>.</p>"
             End If
-            str1 = str1 & " <p style='text-align: center'><b>Por favor verifique sus datos y tenga en cuenta que si su nivel fue modificado, la información de sus formularios puede haber cambiado.</b></p>"
-            str1 = str1 & " </td>"
-            str1 = str1 & " </tr>"
-            str1 = str1 & " </table>"
+            html = html & " <p style='text-align: center'><b>Por favor verifique sus datos y tenga en cuenta que si su nivel fue modificado, la información de sus formularios puede haber cambiado.</b></p>"
+            html = html & " </td>"
+            html = html & " </tr>"
+            html = html & " </table>"
 
 
             str = "{""d"":{""__error"":" & Utilities.Serialize("", StringEscapeHandling.EscapeHtml) & ","
-            str = str & """__body"":" & Utilities.Serialize(str1, StringEscapeHandling.EscapeHtml) & "}}"
+            str = str & """__body"":" & Utilities.Serialize(html, StringEscapeHandling.EscapeHtml) & "}}"
 
         Catch ex As Exception
             str = "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, StringEscapeHandling.EscapeHtml) & "}}"

@@ -374,7 +374,7 @@ Public Class HomeP
     End Function
 
     ''' <summary>
-    ''' With no matching row, AutorizaUsoDatos stays 0 and FechaCierre keeps its default. A null
+    ''' With no matching row, AutorizaUsoDatos stays 0 and FechaAutoriza keeps its default. A null
     ''' authorization date comes back through isnull as 0, which SQL Server reads as its base date.
     ''' Both only matter when AutorizaUsoDatos is not 0.
     ''' </summary>
@@ -383,11 +383,11 @@ Public Class HomeP
 
         Dim cmd As SqlCommand
         Dim cn As SqlConnection
-        Dim query As String
+        Dim strReturn As String
         Dim drd As SqlDataReader
         Dim FechaHoy As Date
-        Dim FechaCierre As Date
-        Dim ArrFechaCierre As String()
+        Dim FechaAutoriza As Date
+        Dim ArrFechaAutoriza As String()
         Dim ArrFechaHoy As String()
         Dim AutorizaUsoDatos As Integer
         Dim RutDocente As Integer
@@ -408,7 +408,7 @@ Public Class HomeP
 
             If drd.Read Then
                 AutorizaUsoDatos = drd("AUTORIZA_USO_DATOS")
-                FechaCierre = drd("FECHA")
+                FechaAutoriza = drd("FECHA")
             End If
 
             drd.Close()
@@ -416,34 +416,34 @@ Public Class HomeP
 
             FechaHoy = CDate(System.DateTime.Now.ToString("yyyy/MM/dd"))
             ArrFechaHoy = Split(FechaHoy.ToString("dd MMMMM"), " ")
-            ArrFechaCierre = Split(FechaCierre.ToString("dd MMMMM"), " ")
+            ArrFechaAutoriza = Split(FechaAutoriza.ToString("dd MMMMM"), " ")
 
             RutDocente = HttpContext.Current.Session("RUT_DOCENTE")
             ' N0 adds group separators from the current culture. For example, 12345678 with check
             ' digit 9 gives 12,345,678-9 or 12.345.678-9.
             RutDocenteDV = String.Format("{0:N0}", RutDocente) & "-" & HttpContext.Current.Session("Rut_DV")
 
-            query = "{""d"":{""__error"":" & """""" & ","
+            strReturn = "{""d"":{""__error"":" & """""" & ","
 
-            query = query + """__Nombre"":" & Utilities.Serialize(HttpContext.Current.Session("Nombre_Docente"), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
-            query = query + """__Rut"":" & Utilities.Serialize(RutDocenteDV, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
-            query = query + """__Marca"":" & Utilities.Serialize(AutorizaUsoDatos, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
+            strReturn = strReturn + """__Nombre"":" & Utilities.Serialize(HttpContext.Current.Session("Nombre_Docente"), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
+            strReturn = strReturn + """__Rut"":" & Utilities.Serialize(RutDocenteDV, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
+            strReturn = strReturn + """__Marca"":" & Utilities.Serialize(AutorizaUsoDatos, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
 
             ' Before consent, the form shows today's date. After consent, it shows the stored
             ' authorization date.
             If AutorizaUsoDatos = 0 Then
-                query = query + """__Fecha"":" & Utilities.Serialize(ArrFechaHoy(0), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
+                strReturn = strReturn + """__Fecha"":" & Utilities.Serialize(ArrFechaHoy(0), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
                 ' __Mes is the last member, so it takes no trailing comma before the closing
                 ' braces.
-                query = query & """__Mes""" & ":" & Utilities.Serialize(ArrFechaHoy(1), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ""
+                strReturn = strReturn & """__Mes""" & ":" & Utilities.Serialize(ArrFechaHoy(1), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ""
             Else
-                query = query + """__Fecha"":" & Utilities.Serialize(ArrFechaCierre(0), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
-                query = query & """__Mes""" & ":" & Utilities.Serialize(ArrFechaCierre(1), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ""
+                strReturn = strReturn + """__Fecha"":" & Utilities.Serialize(ArrFechaAutoriza(0), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
+                strReturn = strReturn & """__Mes""" & ":" & Utilities.Serialize(ArrFechaAutoriza(1), Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ""
             End If
 
-            query = query & "}}"
+            strReturn = strReturn & "}}"
 
-            Return query
+            Return strReturn
 
         Catch ex As System.Exception
             Return "{""d"":{""__error"":" & Utilities.Serialize(ex.Message, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & "}}"
@@ -502,7 +502,6 @@ Public Class HomeP
 
         Dim oBoset As BOSET
         Dim BOSession As BOSession
-        Dim valor As String
 
         Dim idEvaluacion As Integer
 
@@ -525,11 +524,11 @@ Public Class HomeP
             oBoset = CType(HttpContext.Current.Session(KEY_OBJ & "_Boset"), BOSET)
 
             'START ACTUALIZAR A VISTO INFORME COPIA
-            valor = "UPDATE A SET A.ID_ESTADO_INFORME_COPIA = 2 "
-            valor = valor & " FROM PD_ESTADO_AVANCE A "
-            valor = valor & " WHERE A.ID_EVALUACION = " & idEvaluacion
+            strSQL = "UPDATE A SET A.ID_ESTADO_INFORME_COPIA = 2 "
+            strSQL = strSQL & " FROM PD_ESTADO_AVANCE A "
+            strSQL = strSQL & " WHERE A.ID_EVALUACION = " & idEvaluacion
 
-            oBoset.ExecuteNonQuery(valor)
+            oBoset.ExecuteNonQuery(strSQL)
 
             'END ACTUALIZAR
 
@@ -777,12 +776,12 @@ Public Class HomeP
         Dim resultado_Nota2 As String
         Dim output As String
         Dim strBOName As String = "BO_DETECCION_view"
-        Dim html2 As String
+        Dim strError As String
         Dim DatosDocentes2 As String
         Dim iValidacion As Integer
 
         html = String.Empty
-        html2 = String.Empty
+        strError = String.Empty
         resultado = ""
         resultado_copia1 = ""
         resultado_copia2 = ""
@@ -1034,9 +1033,9 @@ Public Class HomeP
 
             HttpContext.Current.Session("COPIAHTML") = html
 
-            ' html2 is never assigned after initialisation, so a successful call always carries an
+            ' strError is never assigned after initialisation, so a successful call always carries an
             ' empty __error.
-            output = "{""d"":{""__error"":" & Utilities.Serialize(html2, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
+            output = "{""d"":{""__error"":" & Utilities.Serialize(strError, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
             output = output & """__body"":" & Utilities.Serialize(html, Newtonsoft.Json.StringEscapeHandling.EscapeHtml) & ","
 
             ' For Tarea 3 these keys are __T3C1_1 for the own answer and __T3C2_1 for the other
@@ -1149,7 +1148,7 @@ Public Class HomeP
 
             'Get a reference to the Table Element.
             Dim CopiaInformeTable As Table = bodyDocent.Descendants(Of SdtBlock).Where( _
-                Function(r) (DirectCast(r.SdtProperties.GetFirstChild(Of Tag), StringType)).Val = "listaDocentes").SingleOrDefault().Descendants(Of Table)().Single()
+                Function(r) r.SdtProperties.GetFirstChild(Of Tag)().Val = "listaDocentes").SingleOrDefault().Descendants(Of Table)().Single()
 
 
             'OPTENCION DE LA ULTIMA LINEA

@@ -45,7 +45,7 @@ Public Class AvanceAutoevaluacion
             myBoSet.CurrentTable = TablaMaestra
             myBoSet.SearchFilter = "RUT = " & Session("RUT_DOCENTE")
             myBoSet.SearchFilter = "ID_EVALUACION = " & Session("IdEvaluacion")
-            myBoSet.FillBoset(1 + 2 + 1)
+            myBoSet.FillBoset(4)
 
 
             ' Not kept in session. Informe_AvanceAE opens the same boset number again to rebuild
@@ -53,7 +53,7 @@ Public Class AvanceAutoevaluacion
             myBosetAE = myBoSession.GetBoset(290, True)
             myBosetAE.ApplyTop = False
             myBosetAE.SearchFilter = "ID_EVALUACION =" & Session("IdEvaluacion")
-            myBosetAE.FillBoset(1 + 2 + 1)
+            myBosetAE.FillBoset(4)
 
 
             Dim strHTML As New StringBuilder
@@ -335,7 +335,7 @@ Public Class AvanceAutoevaluacion
             myBosetInformeAE = myBoSession.GetBoset(290, True)
             myBosetInformeAE.ApplyTop = False
             myBosetInformeAE.SearchFilter = "ID_EVALUACION =" & IdEvaluacion
-            myBosetInformeAE.FillBoset(1 + 2 + 1)
+            myBosetInformeAE.FillBoset(4)
             Avance_AE(htmlString, myBosetInformeAE)
 
             ' GuardarHTML writes this stored copy to disk, so it must be set before that method is
@@ -371,8 +371,7 @@ Public Class AvanceAutoevaluacion
         ' The string must not be Nothing, and more than five characters index past the array and
         ' throw.
         For varIterador = 0 To strRespuesta.Length - 1
-            Dim carAux As Char = strRespuesta(varIterador)
-            strCaracter = carAux.ToString.ToUpper
+            strCaracter = strRespuesta(varIterador).ToString.ToUpper
 
             If varIterador = 4 Then
                 If strCaracter = "I" Then
@@ -414,8 +413,7 @@ Public Class AvanceAutoevaluacion
     ''' </summary>
     Public Shared Function obtenerListadoPreguntasTabla(ByVal varNumPregunta As String) As String()
         Dim resArreglo() As String = Nothing
-        Dim varPregunta As String = varNumPregunta
-        Select Case varPregunta
+        Select Case varNumPregunta
             Case "1"
                 resArreglo = New String() {"1.-¿Conozco las características, conocimientos y experiencias de mis estudiantes?",
                                            "En mi trabajo <b>durante este semestre...</b>",

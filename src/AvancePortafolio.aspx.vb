@@ -34,14 +34,14 @@ Public Class AvancePortafolio
             myBoSet.SearchFilter = "ID_EVALUACION = " & Session("IdEvaluacion")
             myBoSet.FillBoset(4)
 
-            Dim fi As String = String.Empty
+            Dim Habilitar_Descarga As String = String.Empty
             Dim nivel_codigo As String = String.Empty
             Dim sql As String
             Dim IdEvaluacion As Integer
             Dim html2 As New System.Text.StringBuilder
 
             Dim MyDataReader As SqlClient.SqlDataReader
-            Dim sin_fecha1, sin_fecha2, sin_fecha3 As String
+            Dim fecha1, fecha2, fecha3 As String
 
             Dim objT1 As Solex.Base.Comun.Utilities
             objT1 = New Solex.Base.Comun.Utilities
@@ -51,16 +51,16 @@ Public Class AvancePortafolio
             sql = "SELECT T1_1_FECHA, T1_2_FECHA, T1_3_FECHA FROM PD_T1 WHERE ID_EVALUACION = " & IdEvaluacion
             MyDataReader = myBoSet.ExecuteReader(sql)
             While MyDataReader.Read
-                sin_fecha1 = MyDataReader.Item(0).ToString
-                sin_fecha2 = MyDataReader.Item(1).ToString
-                sin_fecha3 = MyDataReader.Item(2).ToString
+                fecha1 = MyDataReader.Item(0).ToString
+                fecha2 = MyDataReader.Item(1).ToString
+                fecha3 = MyDataReader.Item(2).ToString
             End While
             MyDataReader.Close()
             MyDataReader = Nothing
 
-            fi = myBoSet.ExecuteScalar("select valor from bo_parametros where parametro='HABILITAR DESCARGA PDF PORTAFOLIO'")
+            Habilitar_Descarga = myBoSet.ExecuteScalar("select valor from bo_parametros where parametro='HABILITAR DESCARGA PDF PORTAFOLIO'")
 
-            If fi = 1 Then
+            If Habilitar_Descarga = 1 Then
                 Mostrar_Avance_PDF_PF.Style.Add("display", "normal")
             End If
 
@@ -90,10 +90,10 @@ Public Class AvancePortafolio
                     End If
                     html2.Append("</tr>")
 
-                    If sin_fecha1 = "" Then
+                    If fecha1 = "" Then
                         html2.Append("<tr> <td> Tabla descripción de clases </br> <b>SIN FECHA</b> </td>")
                     Else
-                        html2.Append("<tr> <td> Tabla descripción de clases </br> <b>" & objT1.TextToHtml(sin_fecha1) & "</b> </td>")
+                        html2.Append("<tr> <td> Tabla descripción de clases </br> <b>" & objT1.TextToHtml(fecha1) & "</b> </td>")
                     End If
 
                     If T1cantRecuadros < 4 Then
@@ -105,10 +105,10 @@ Public Class AvancePortafolio
 
                 Else
                     html2.Append("<tr> <td rowspan='3' style='background-color:#7FA3CF; text-align:center'> <b> Planificación </b> </td>")
-                    If sin_fecha1 = "" Then
+                    If fecha1 = "" Then
                         html2.Append("<td> Tabla descripción de clases </br> <b>SIN FECHA</b> </td>")
                     Else
-                        html2.Append("<td> Tabla descripción de clases </br> <b>" & objT1.TextToHtml(sin_fecha1) & "</b> </td>")
+                        html2.Append("<td> Tabla descripción de clases </br> <b>" & objT1.TextToHtml(fecha1) & "</b> </td>")
                     End If
                     If T1cantRecuadros < 4 Then
                         html2.Append("<td style='background-color:#953735'><font color=#FFFFFF> Hay recuadros SIN texto. </td>")
@@ -118,10 +118,10 @@ Public Class AvancePortafolio
                     html2.Append("</tr>")
                 End If
 
-                If sin_fecha2 = "" Then
+                If fecha2 = "" Then
                     html2.Append("<tr> <td> Tabla descripción de clases </br> <b>SIN FECHA</b> </td>")
                 Else
-                    html2.Append("<tr> <td> Tabla descripción de clases </br> <b>" & objT1.TextToHtml(sin_fecha2) & "</b> </td>")
+                    html2.Append("<tr> <td> Tabla descripción de clases </br> <b>" & objT1.TextToHtml(fecha2) & "</b> </td>")
                 End If
                 If T2cantRecuadros < 4 Then
                     html2.Append("<td style='background-color:#953735'><font color=#FFFFFF> Hay recuadros SIN texto. </td>")
@@ -130,10 +130,10 @@ Public Class AvancePortafolio
                 End If
                 html2.Append("</tr>")
 
-                If sin_fecha3 = "" Then
+                If fecha3 = "" Then
                     html2.Append("<tr> <td> Tabla descripción de clases </br> <b>SIN FECHA</b> </td>")
                 Else
-                    html2.Append("<tr> <td> Tabla descripción de clases </br> <b>" & objT1.TextToHtml(sin_fecha3) & " </b></td>")
+                    html2.Append("<tr> <td> Tabla descripción de clases </br> <b>" & objT1.TextToHtml(fecha3) & " </b></td>")
                 End If
 
                 If T3cantRecuadros < 4 Then

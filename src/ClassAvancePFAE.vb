@@ -92,7 +92,7 @@ Public Class ClassAvancePFAE
 
 
                     stNombre_archivo = stPathDescarga & "Temp/" & stNomInformeAvance & ".docx"
-                    Dim stPathNomPlanSnIncP7 As String
+                    Dim stPathNomPlantillaPF As String
                     ' COD_NIVEL "EMTP" selects the TP template here and Tags_BodyPFTP below. Every
                     ' other level uses the standard template and Tags_BodyPF. Both choices must
                     ' stay in step, because each routine expects its own template's table
@@ -100,9 +100,9 @@ Public Class ClassAvancePFAE
                     If Not dr_Avance("COD_NIVEL") = "EMTP" Then
                         ' stPath_Plantilla is joined directly to the file name, so it must end
                         ' with a path separator.
-                        stPathNomPlanSnIncP7 = ConfigurationManager.AppSettings("stPath_Plantilla") & ConfigurationManager.AppSettings("stNombre_AvancePF")
+                        stPathNomPlantillaPF = ConfigurationManager.AppSettings("stPath_Plantilla") & ConfigurationManager.AppSettings("stNombre_AvancePF")
                     Else
-                        stPathNomPlanSnIncP7 = ConfigurationManager.AppSettings("stPath_Plantilla") & ConfigurationManager.AppSettings("stNombre_AvancePFTP")
+                        stPathNomPlantillaPF = ConfigurationManager.AppSettings("stPath_Plantilla") & ConfigurationManager.AppSettings("stNombre_AvancePFTP")
                     End If
 
 
@@ -118,7 +118,7 @@ Public Class ClassAvancePFAE
                         ' at once and returned as if it were the new one.
                         If System.IO.File.Exists(stPathDescarga & nom_archivoPdfsinext & ".pdf") Then System.IO.File.Delete(stPathDescarga & nom_archivoPdfsinext & ".pdf")
                         ' The template is copied over any file of the same name left in Temp.
-                        System.IO.File.Copy(stPathNomPlanSnIncP7, stNombre_archivo, True)
+                        System.IO.File.Copy(stPathNomPlantillaPF, stNombre_archivo, True)
 
                         ' The copy is opened for editing, so Close writes the changes back into
                         ' it.
@@ -406,8 +406,8 @@ Public Class ClassAvancePFAE
         ' throws NullReferenceException. SingleOrDefault throws InvalidOperationException if two
         ' blocks share the tag. It returns Nothing if no block has it, which then fails on the
         ' next line.
-        Dim tblPFTP As SdtBlock = NuevoBody.Descendants(Of SdtBlock)().Where(Function(r) CType(r.SdtProperties.GetFirstChild(Of Tag), StringType).Val = nom_block).SingleOrDefault()
-        Dim paragraphs = tblPFTP.Descendants(Of Paragraph)()
+        Dim bloque As SdtBlock = NuevoBody.Descendants(Of SdtBlock)().Where(Function(r) r.SdtProperties.GetFirstChild(Of Tag).Val = nom_block).SingleOrDefault()
+        Dim paragraphs = bloque.Descendants(Of Paragraph)()
 
         ' Every paragraph of the block is removed, including the one holding the placeholder text.
         ' The converted HTML therefore takes the place of the placeholder instead of sitting next
@@ -421,7 +421,7 @@ Public Class ClassAvancePFAE
         ' before any tag routine reaches this method. Parse returns the elements in order, and
         ' they are appended after whatever is left in the block.
         Dim newElements As IList(Of OpenXmlCompositeElement) = converter.Parse(contenido)
-        tblPFTP.SdtContentBlock.Append(newElements)
+        bloque.SdtContentBlock.Append(newElements)
 
     End Sub
 
@@ -1047,7 +1047,7 @@ Public Class ClassAvancePFAE
 
         Try
 
-            Dim tblReflexion As SdtBlock = NuevoBody.Descendants(Of SdtBlock)().Where(Function(r) CType(r.SdtProperties.GetFirstChild(Of Tag), StringType).Val = "tblReflexion").SingleOrDefault()
+            Dim tblReflexion As SdtBlock = NuevoBody.Descendants(Of SdtBlock)().Where(Function(r) r.SdtProperties.GetFirstChild(Of Tag).Val = "tblReflexion").SingleOrDefault()
             Dim paragraphs = tblReflexion.Descendants(Of Paragraph)()
             ' This is the third table in document order inside the tblReflexion block, counting
             ' nested tables. A table added before it in the template changes which table loses its
@@ -1138,7 +1138,7 @@ Public Class ClassAvancePFAE
             Const sTpEval = "A"
 
             'PFTP
-            Dim tblPFTP As SdtBlock = NuevoBody.Descendants(Of SdtBlock)().Where(Function(r) CType(r.SdtProperties.GetFirstChild(Of Tag), StringType).Val = "tblPFTP").SingleOrDefault()
+            Dim tblPFTP As SdtBlock = NuevoBody.Descendants(Of SdtBlock)().Where(Function(r) r.SdtProperties.GetFirstChild(Of Tag).Val = "tblPFTP").SingleOrDefault()
             Dim paragraphs = tblPFTP.Descendants(Of Paragraph)()
 
             stFiles = ""
@@ -1690,7 +1690,7 @@ Public Class ClassAvancePFAE
             ' The whole tblPFTP block is scanned on every call, whatever paragraph is passed in. A
             ' tag replaced on an earlier call is no longer present, so later calls find only what
             ' is still left. The standard template must also tag its block "tblPFTP".
-            Dim tblPFTP As SdtBlock = NuevoBody.Descendants(Of SdtBlock)().Where(Function(r) CType(r.SdtProperties.GetFirstChild(Of Tag), StringType).Val = "tblPFTP").SingleOrDefault()
+            Dim tblPFTP As SdtBlock = NuevoBody.Descendants(Of SdtBlock)().Where(Function(r) r.SdtProperties.GetFirstChild(Of Tag).Val = "tblPFTP").SingleOrDefault()
             Dim paragraphs = tblPFTP.Descendants(Of Paragraph)()
 
             stFiles = ""

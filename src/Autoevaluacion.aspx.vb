@@ -51,8 +51,8 @@ Public Class Autoevaluacion
                 ElseIf myBoSet.BOSession.Profile = 501 Then
                     CType(Session("TipoAcceso"), Hashtable)("AE") = "V"
                 Else
-                    '' ComentarioAntiguo: El directivo tiene acceso de consulta
-                    '' ComentarioAntiguo: El docente puede editar entre las fechas de apertura y cierre
+                    '' El directivo tiene acceso de consulta
+                    '' El docente puede editar entre las fechas de apertura y cierre
                     If Me.fechaActual > Session("cierre_autoevaluacion") Then
                         Dim accesoD As String = Session("TipoAccesoDocente")
                         Utilities.CalcularTipoAcceso(CType(Session("TipoAcceso"), Hashtable), accesoD, "AE", 0)
@@ -116,7 +116,7 @@ Public Class Autoevaluacion
             myBoSet.SetNewRow(row, "FECHA_ACTUALIZACION", myBoSet.GetDBDate())
             myBoSet.SetNewRow(row, "ID_USR_ACTUALIZACION", myBoSet.BOSession.UserID)
 
-            If myBoSet.AddRowToDataset(row, 0, Nothing) Then
+            If myBoSet.AddRowToDataset(row, ARTD.Ninguna, Nothing) Then
                 If myBoSet.Save(1, True, Nothing) Then
                     Dim mySqlParams(0) As BoParameter
                     mySqlParams(0) = New BoParameter("@ID_EVALUACION", BoType.CODE, 32, Session("IdEvaluacion"))
@@ -218,8 +218,8 @@ Public Class Autoevaluacion
             ElseIf CType(System.Web.HttpContext.Current.Session("MySession"), BOSession).Profile = 501 Then
                 CType(System.Web.HttpContext.Current.Session("TipoAcceso"), Hashtable)("AE") = "V"
             Else
-                '' ComentarioAntiguo: El directivo tiene acceso de consulta
-                '' ComentarioAntiguo: El docente puede editar entre las fechas de apertura y cierre
+                '' El directivo tiene acceso de consulta
+                '' El docente puede editar entre las fechas de apertura y cierre
                 If fechaActual > System.Web.HttpContext.Current.Session("cierre_autoevaluacion") Then
                     Dim accesoD As String = System.Web.HttpContext.Current.Session("TipoAccesoDocente")
                     Utilities.CalcularTipoAcceso(CType(System.Web.HttpContext.Current.Session("TipoAcceso"), Hashtable), accesoD, "AE", 0)

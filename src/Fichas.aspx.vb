@@ -83,25 +83,25 @@ Partial Public Class Fichas
         Dim Ano As String = String.Empty
         Dim Evaluacion As Integer
         Dim ID_APLICACION As Integer = 296
-        Dim ID_TABLA As Integer = 297
+        Dim ID_APLICACION_RESPALDO As Integer = 297
         Dim msgError As String = String.Empty
 
         If System.Web.HttpContext.Current.Session(ID_APLICACION & "_Boset") Is Nothing Then
             System.Web.HttpContext.Current.Session(ID_APLICACION & "_Boset") = DirectCast(System.Web.HttpContext.Current.Session("MySession"), BOSession).GetBoset(ID_APLICACION, True)
         End If
 
-        If System.Web.HttpContext.Current.Session(ID_TABLA & "_Boset") Is Nothing Then
-            System.Web.HttpContext.Current.Session(ID_TABLA & "_Boset") = DirectCast(System.Web.HttpContext.Current.Session("MySession"), BOSession).GetBoset(ID_TABLA, True)
+        If System.Web.HttpContext.Current.Session(ID_APLICACION_RESPALDO & "_Boset") Is Nothing Then
+            System.Web.HttpContext.Current.Session(ID_APLICACION_RESPALDO & "_Boset") = DirectCast(System.Web.HttpContext.Current.Session("MySession"), BOSession).GetBoset(ID_APLICACION_RESPALDO, True)
         End If
-        Dim boDocumento As BOSET = DirectCast(System.Web.HttpContext.Current.Session(ID_TABLA & "_Boset"), BOSET)
+        Dim boRespaldo As BOSET = DirectCast(System.Web.HttpContext.Current.Session(ID_APLICACION_RESPALDO & "_Boset"), BOSET)
         Dim consultaEv As BOSET = DirectCast(System.Web.HttpContext.Current.Session(ID_APLICACION & "_Boset"), BOSET)
 
         Try
             Dim iDocumento As Integer = CType(idDocumento, Integer)
             Dim FileName As String = String.Empty
             Dim Path As String = String.Empty
-            Dim tipoSecion = CType(System.Web.HttpContext.Current.Session(idApliccion & "_Boset"), BOSET)
-            If tipoSecion IsNot Nothing AndAlso idTabla = tipoSecion.GetString("ID_" & Tabla) Then
+            Dim boPadre = CType(System.Web.HttpContext.Current.Session(idApliccion & "_Boset"), BOSET)
+            If boPadre IsNot Nothing AndAlso idTabla = boPadre.GetString("ID_" & Tabla) Then
                 consultaEv.Reset()
                 consultaEv.SearchFilter = "ID_DOCUMENTO = " & iDocumento.ToString
                 consultaEv.FillBoset(4)
@@ -110,34 +110,34 @@ Partial Public Class Fichas
                     Ano = System.Web.HttpContext.Current.Session("AnoPeriodo")
                     Evaluacion = CType(System.Web.HttpContext.Current.Session("IdEvaluacion"), Integer)
                     Path = System.Configuration.ConfigurationManager.AppSettings("PathDocumento") + Ano & "/" & Evaluacion & "/" & consultaEv.GetString("NOMBRE_DOCUMENTO_SERVIDOR")
-                    Dim dVersion As DataRow = boDocumento.NewRow()
-                    boDocumento.SetNewRow(dVersion, "ID_DOCUMENTO", consultaEv.GetInteger("ID_DOCUMENTO"))
-                    boDocumento.SetNewRow(dVersion, "NOMBRE_TABLA", consultaEv.GetString("NOMBRE_TABLA"))
-                    boDocumento.SetNewRow(dVersion, "ID_TABLA", consultaEv.GetInteger("ID_TABLA"))
-                    boDocumento.SetNewRow(dVersion, "NOMBRE_CAMPO", consultaEv.GetString("NOMBRE_CAMPO"))
-                    boDocumento.SetNewRow(dVersion, "ID_EVALUACION", consultaEv.GetInteger("ID_EVALUACION"))
-                    boDocumento.SetNewRow(dVersion, "NOMBRE_DOCUMENTO_REAL", consultaEv.GetString("NOMBRE_DOCUMENTO_REAL"))
-                    boDocumento.SetNewRow(dVersion, "NOMBRE_DOCUMENTO_REAL_FORMATEADO", consultaEv.GetString("NOMBRE_DOCUMENTO_REAL_FORMATEADO"))
-                    boDocumento.SetNewRow(dVersion, "NOMBRE_DOCUMENTO_SERVIDOR", consultaEv.GetString("NOMBRE_DOCUMENTO_SERVIDOR"))
-                    boDocumento.SetNewRow(dVersion, "TIPO_MATERIAL", consultaEv.GetString("TIPO_MATERIAL"))
-                    boDocumento.SetNewRow(dVersion, "PESO", consultaEv.GetString("PESO"))
-                    boDocumento.SetNewRow(dVersion, "OPERACION", "ELIMINA")
-                    boDocumento.SetNewRow(dVersion, "ID_USR_ACTUALIZACION", consultaEv.BOSession.UserID)
-                    boDocumento.SetNewRow(dVersion, "FECHA_ACTUALIZACION", consultaEv.GetDBDate)
-                    If Not boDocumento.AddRowToDataset(dVersion) Then
-                        msgError = boDocumento.ErrorMessage
+                    Dim dVersion As DataRow = boRespaldo.NewRow()
+                    boRespaldo.SetNewRow(dVersion, "ID_DOCUMENTO", consultaEv.GetInteger("ID_DOCUMENTO"))
+                    boRespaldo.SetNewRow(dVersion, "NOMBRE_TABLA", consultaEv.GetString("NOMBRE_TABLA"))
+                    boRespaldo.SetNewRow(dVersion, "ID_TABLA", consultaEv.GetInteger("ID_TABLA"))
+                    boRespaldo.SetNewRow(dVersion, "NOMBRE_CAMPO", consultaEv.GetString("NOMBRE_CAMPO"))
+                    boRespaldo.SetNewRow(dVersion, "ID_EVALUACION", consultaEv.GetInteger("ID_EVALUACION"))
+                    boRespaldo.SetNewRow(dVersion, "NOMBRE_DOCUMENTO_REAL", consultaEv.GetString("NOMBRE_DOCUMENTO_REAL"))
+                    boRespaldo.SetNewRow(dVersion, "NOMBRE_DOCUMENTO_REAL_FORMATEADO", consultaEv.GetString("NOMBRE_DOCUMENTO_REAL_FORMATEADO"))
+                    boRespaldo.SetNewRow(dVersion, "NOMBRE_DOCUMENTO_SERVIDOR", consultaEv.GetString("NOMBRE_DOCUMENTO_SERVIDOR"))
+                    boRespaldo.SetNewRow(dVersion, "TIPO_MATERIAL", consultaEv.GetString("TIPO_MATERIAL"))
+                    boRespaldo.SetNewRow(dVersion, "PESO", consultaEv.GetString("PESO"))
+                    boRespaldo.SetNewRow(dVersion, "OPERACION", "ELIMINA")
+                    boRespaldo.SetNewRow(dVersion, "ID_USR_ACTUALIZACION", consultaEv.BOSession.UserID)
+                    boRespaldo.SetNewRow(dVersion, "FECHA_ACTUALIZACION", consultaEv.GetDBDate)
+                    If Not boRespaldo.AddRowToDataset(dVersion) Then
+                        msgError = boRespaldo.ErrorMessage
                         Resultado = "{""d"":{""__error"":" & Utilities.Serialize(msgError, StringEscapeHandling.EscapeHtml) & ","
                         Resultado = Resultado & """__message"":""""}}"
-                        boDocumento.RejectChanges()
+                        boRespaldo.RejectChanges()
                         consultaEv.RollbackTransaction(True)
                         Return Resultado
                     End If
 
-                    If Not boDocumento.Save(1, True, Nothing) Then
-                        msgError = boDocumento.ErrorMessage
+                    If Not boRespaldo.Save(1, True, Nothing) Then
+                        msgError = boRespaldo.ErrorMessage
                         Resultado = "{""d"":{""__error"":" & Utilities.Serialize(msgError, StringEscapeHandling.EscapeHtml) & ","
                         Resultado = Resultado & """__message"":""""}}"
-                        boDocumento.RejectChanges()
+                        boRespaldo.RejectChanges()
                         consultaEv.RollbackTransaction(True)
                         Return Resultado
                     End If

@@ -75,13 +75,13 @@ Public Class Tarea5
 
         Dim tabla As New Hashtable()
 
-        Dim s_img_nivelsubsector As String = "../../Archivos/QME_" & rec_NOMBRE_TABLA.Value & Session("CodNivel") & "_" & Session("AnoPeriodo") & ".png"
-        Dim s_img_nivel As String = "../../Archivos/QME_" & rec_NOMBRE_TABLA.Value & "_" & Session("AnoPeriodo") & ".png"
+        Dim s_img_nivel As String = "../../Archivos/QME_" & rec_NOMBRE_TABLA.Value & Session("CodNivel") & "_" & Session("AnoPeriodo") & ".png"
+        Dim s_img As String = "../../Archivos/QME_" & rec_NOMBRE_TABLA.Value & "_" & Session("AnoPeriodo") & ".png"
 
-        If System.IO.File.Exists(Server.MapPath(s_img_nivelsubsector)) Then
-            DesEsp.Value = s_img_nivelsubsector
-        ElseIf System.IO.File.Exists(Server.MapPath(s_img_nivel)) Then
+        If System.IO.File.Exists(Server.MapPath(s_img_nivel)) Then
             DesEsp.Value = s_img_nivel
+        ElseIf System.IO.File.Exists(Server.MapPath(s_img)) Then
+            DesEsp.Value = s_img
         Else
             DesEsp.Value = String.Empty
         End If
@@ -107,7 +107,7 @@ Public Class Tarea5
             myBoSet.SetNewRow(row, "FECHA_CREACION", myBoSet.GetDBDate)
             myBoSet.SetNewRow(row, "FECHA_ACTUALIZACION", myBoSet.GetDBDate)
             myBoSet.SetNewRow(row, "ID_USR_ACTUALIZACION", myBoSet.BOSession.UserID)
-            If myBoSet.AddRowToDataset(row, CType(0, ARTD), Nothing) Then
+            If myBoSet.AddRowToDataset(row, ARTD.Ninguna, Nothing) Then
                 If myBoSet.Save(1, True, Nothing) Then
                     Dim myBOParams(0) As BoParameter
                     myBOParams(0) = New BoParameter("@ID_EVALUACION", BoType.Integer, 32, Session("IdEvaluacion"))

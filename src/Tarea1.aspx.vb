@@ -24,7 +24,7 @@ Partial Class Tarea1
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim SQL As String = ""
 
-        Dim ParameterHoy As Date
+        Dim FechaHoy As Date
         Dim FechaApertura As Date
         Dim Nota As String = ""
 
@@ -32,7 +32,7 @@ Partial Class Tarea1
 
             ' Formatting and reassigning the date drops the time of day, so the test against the
             ' opening date below compares whole days.
-            ParameterHoy = Date.Now.ToString("yyyy/MM/dd")
+            FechaHoy = Date.Now.ToString("yyyy/MM/dd")
             If Not Page.IsPostBack Then
 
                 myBoSession = CType(Session("MySession"), BOSession)
@@ -50,8 +50,8 @@ Partial Class Tarea1
                 ' The parameter is stored as text in dd/mm/yyyy form (style 103). Before that day
                 ' both save buttons are disabled, but the form still loads and shows the record.
                 FechaApertura = myBoSet.ExecuteScalar("select convert(datetime, valor, 103) from bo_parametros where parametro = 'APERTURA_ELABORACION_PF'")
-                ParameterHoy = Date.Now.ToString("yyyy/MM/dd")
-                If ParameterHoy < FechaApertura Then
+                FechaHoy = Date.Now.ToString("yyyy/MM/dd")
+                If FechaHoy < FechaApertura Then
                     guardar1.Disabled = True
                     guardar2.Disabled = True
                 End If
@@ -98,13 +98,13 @@ Partial Class Tarea1
         Dim rowCS As HashTable = New HashTable()
         Dim strSubsector As String = ""
 
-        Dim paramString1 As String = "../../Archivos/QME_" & rec_NOMBRE_TABLA.Value & Session("CodNivel") & "_" & Session("AnoPeriodo") & ".png"
-        Dim paramString2 As String = "../../Archivos/QME_" & rec_NOMBRE_TABLA.Value & "_" & Session("AnoPeriodo") & ".png"
+        Dim rutaNivel As String = "../../Archivos/QME_" & rec_NOMBRE_TABLA.Value & Session("CodNivel") & "_" & Session("AnoPeriodo") & ".png"
+        Dim rutaGeneral As String = "../../Archivos/QME_" & rec_NOMBRE_TABLA.Value & "_" & Session("AnoPeriodo") & ".png"
 
-        If IO.File.Exists(Server.MapPath(paramString1)) Then
-            DesEsp.Value = paramString1
-        ElseIf IO.File.Exists(Server.MapPath(paramString2)) Then
-            DesEsp.Value = paramString2
+        If IO.File.Exists(Server.MapPath(rutaNivel)) Then
+            DesEsp.Value = rutaNivel
+        ElseIf IO.File.Exists(Server.MapPath(rutaGeneral)) Then
+            DesEsp.Value = rutaGeneral
         Else
             DesEsp.Value = String.Empty
         End If

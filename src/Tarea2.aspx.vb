@@ -109,10 +109,10 @@ Public Class Tarea2
             myBoSet.SetNewRow(myRow, "FECHA_CREACION", myBoSet.GetDBDate())
             myBoSet.SetNewRow(myRow, "FECHA_ACTUALIZACION", myBoSet.GetDBDate())
             myBoSet.SetNewRow(myRow, "ID_USR_ACTUALIZACION", myBoSet.BOSession.UserID)
-            If myBoSet.AddRowToDataset(myRow, 0) Then
+            If myBoSet.AddRowToDataset(myRow, ARTD.Ninguna) Then
                 If myBoSet.Save(1, True) Then
                     Dim arrBoParameters(0) As BoParameter
-                    arrBoParameters(0) = New BoParameter("@ID_EVALUACION", 2, 32, Session("IdEvaluacion"))
+                    arrBoParameters(0) = New BoParameter("@ID_EVALUACION", BoType.Number, 32, Session("IdEvaluacion"))
                     myBoSet.ExecuteSp("PD_INS_ESTADO_AVANCE", arrBoParameters)
                     myBoSet.ExecuteSp("PD_ACT_ESTADO_AVANCE_T2", arrBoParameters)
                 Else
@@ -233,7 +233,7 @@ Public Class Tarea2
 
                             If myBoSet.Save(1, True) Then
                                 Dim arrBoParameters(0) As BoParameter
-                                arrBoParameters(0) = New BoParameter("@ID_EVALUACION", 2, 32, HttpContext.Current.Session("IdEvaluacion"))
+                                arrBoParameters(0) = New BoParameter("@ID_EVALUACION", BoType.Number, 32, HttpContext.Current.Session("IdEvaluacion"))
                                 myBoSet.ExecuteSp("PD_ACT_ESTADO_AVANCE_T2", arrBoParameters)
 
                                 CmdResult = "{""d"":{""__error"":"""","

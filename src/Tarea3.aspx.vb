@@ -100,7 +100,7 @@ Partial Public Class Tarea3
             myBoSet.SetNewRow(DrTable, "FECHA_ACTUALIZACION", myBoSet.GetDBDate)
             myBoSet.SetNewRow(DrTable, "ID_USR_ACTUALIZACION", myBoSet.BOSession.UserID)
 
-            If (((myBoSet.AddRowToDataset(DrTable)))) Then
+            If myBoSet.AddRowToDataset(DrTable) Then
                 If (myBoSet.Save()) Then
 
                     'actualiza estado avance 
@@ -201,7 +201,7 @@ Partial Public Class Tarea3
                                 ' shape. ROWSTAMP is the new value, and the page must send it on
                                 ' its next save, or the check above fails.
                                 Salida = "{""d"":{""__error"":""" & MyError & ""","
-                                Salida &= """__rowindex"":""" & CStr(myBoSet.CurrRow) & ""","
+                                Salida &= """__rowindex"":""" & myBoSet.CurrRow & ""","
                                 Salida &= """__ID_T3"":""" & myBoSet.GetInteger("ID_T3") & ""","
                                 RowStamp = Utilities.RowstampToString(myBoSet.GetObject("ROWSTAMP"))
                                 Salida &= """ROWSTAMP"":""" & RowStamp & """"
@@ -210,7 +210,6 @@ Partial Public Class Tarea3
                                 MyError = myBoSet.ErrorMessage
                                 cLog.WriteMessage("Save T3-" & myBoSet.GetString("ID_EVALUACION") & "-" & MyError)
 
-                                MyError = myBoSet.ErrorMessage
                                 ' A database message containing "interbloqueo" is replaced with a
                                 ' generic retry message. Any other message is returned as it is.
                                 If (MyError.IndexOf("interbloqueo") > 0) Then

@@ -71,8 +71,8 @@ Public Class Tarea4
 
     Sub ComboNivel()
         Dim hsDatosDesempeno As New Hashtable
-        Dim strSqlSelect As String = ""
-        strSqlSelect = Session("CodSubSector")
+        Dim strSubsector As String = ""
+        strSubsector = Session("CodSubSector")
     End Sub
 
     Sub MostrarDesempenoEsperado()
@@ -112,7 +112,7 @@ Public Class Tarea4
             myBoSet.SetNewRow(newrow, "ID_USR_ACTUALIZACION", myBoSet.BOSession.UserID)
             If myBoSet.AddRowToDataset(newrow) Then
                 If myBoSet.Save Then
-                    'CORREGIDO, inserta estado avance para el id de Evaluacion actual
+                    'inserta estado avance para el id de Evaluacion actual
                     Dim params(0) As BoParameter
                     params(0) = New BoParameter("@ID_EVALUACION", BoType.Number, 32, Session.Item("IdEvaluacion"))
                     myBoSet.ExecuteSp("PD_INS_ESTADO_AVANCE", params)
@@ -154,7 +154,7 @@ Public Class Tarea4
 
     <WebMethod()> _
     Public Shared Function SaveData(ByVal [mode] As String, ByVal formVars As NameValue()) As String
-        Const Aplicacion_Id = 294 'nueva tarea (tarea 34) 
+        Const Aplicacion_Id = 294
         Const TablaMaestra As String = "PD_T4"
         Dim jsonBody As String = String.Empty
         Dim rowstamp As String = String.Empty
@@ -299,7 +299,7 @@ Public Class Tarea4
                     htmlTabla &= "<img alt='Ver' title='Ver' class='adjunto' id='imgBtn_View_" & i & "' src='../../Imagenes/Lookup.png' style='cursor:hand' onclick='javascript:descargar_documento(" & tablaDocumento.GetString("ID_DOCUMENTO") & ")' />"
                     If CType(System.Web.HttpContext.Current.Session.Item("TipoAcceso"), System.Collections.Hashtable)(nombreTabla) = "E" Then
                         htmlTabla &= "&nbsp;&nbsp;&nbsp;<img alt='Reemplazar' title='Reemplazar' class='adjunto' id='imgBtn_Update_" & i & "' src='../../Imagenes/Edit.png' style='cursor:hand' onclick='javascript:cargar_documento(" & tablaDocumento.GetString("ID_DOCUMENTO") & ",""" & tipoMaterial & """, function () {cargar_tabla(" & param & ");})' />"
-                        htmlTabla &= "&nbsp;&nbsp;&nbsp;<img alt='Eliminar' title='Eliminar' class='adjunto' id='imgBtn_Delete_" & i & "' src='../../Imagenes/Delete.png' style='cursor:hand' onclick='javascript:eliminar_documento(" & tablaDocumento.GetString("ID_DOCUMENTO") & "," & tablaDocumento.GetString("ID_TABLA") & ",""T4""," & Aplicacion_Id_Documento - 2 & ",""" & tipoMaterial & """, function () {cargar_tabla(" & param & ");})' />"
+                        htmlTabla &= "&nbsp;&nbsp;&nbsp;<img alt='Eliminar' title='Eliminar' class='adjunto' id='imgBtn_Delete_" & i & "' src='../../Imagenes/Delete.png' style='cursor:hand' onclick='javascript:eliminar_documento(" & tablaDocumento.GetString("ID_DOCUMENTO") & "," & tablaDocumento.GetString("ID_TABLA") & ",""T4"",294,""" & tipoMaterial & """, function () {cargar_tabla(" & param & ");})' />"
                     End If
                     htmlTabla &= "</td>"
                     htmlTabla &= "</tr>"

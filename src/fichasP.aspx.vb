@@ -190,9 +190,9 @@ Public Class FichasP
                         Throw New Exception(boServer_Doc_Actividades.ErrorMessage)
                     End If
                     ' Actualizo Archivos Cargados
-                    Dim prevParamm(0) As BoParameter
-                    prevParamm(0) = New BoParameter("@ID_EVALUACION", BoType.Integer, 32, IdEval)
-                    boServer_Doc_Actividades.ExecuteSp("PD_ACT_ESTADO_AVANCE_" & sTabla, prevParamm)
+                    Dim lParams(0) As BoParameter
+                    lParams(0) = New BoParameter("@ID_EVALUACION", BoType.Integer, 32, IdEval)
+                    boServer_Doc_Actividades.ExecuteSp("PD_ACT_ESTADO_AVANCE_" & sTabla, lParams)
 
                     sSalida = "{""d"":{""__error"":"""","
                     sSalida += """__message"":""El archivo fue eliminado exitosamente.""}}"
@@ -206,7 +206,7 @@ Public Class FichasP
                     ' The backup row is added and saved only after the commit, outside the
                     ' transaction. A failure here returns an error and discards only the backup
                     ' changes, while the document deletion stays committed.
-                    If boRespaldo_Doc_Actividades.AddRowToDataset(lDataRow, 0, Nothing) = False Then
+                    If boRespaldo_Doc_Actividades.AddRowToDataset(lDataRow, ARTD.Ninguna, Nothing) = False Then
                         ' si hay error en la inserción en la tabla de respaldo 
                         ' descartamos los cambios del respaldo y cortocircuitamos la rutina
                         Dim sError As String = boRespaldo_Doc_Actividades.ErrorMessage
